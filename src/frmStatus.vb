@@ -1,0 +1,7 @@
+''' <summary>
+''' Borderless, top-most status box; all of its content comes from the designer part.
+''' </summary>
+Public Class frmStatus
+
+
+End Class
