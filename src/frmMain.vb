@@ -111,22 +111,22 @@ Public Class frmMain
 
         'Check for Settings XML files. if not found create them with empty tables.
         If Not System.IO.File.Exists(WiFi_XML.edlNetSet_filePath) Then
-            If WiFi_XML.CreateEmptyTable("edlNet", WiFi_XML.edlNetSet_filePath, New String() {"Description", "Value", "Command", "ComboBox", "Hex", "ReadOnly", "Hide", "IgnoreErr", "ToolTip"}) = False Then
+            If WiFi_XML.CreateEmptyTable("edlNet", WiFi_XML.edlNetSet_filePath, New String() {"Description", "Value", "Command", "ComboBox", "Hex", "ReadOnly", "Hide", "IgnoreErr", "WrtOnChange", "ToolTip"}) = False Then
                 End
             End If
         End If
         If Not System.IO.File.Exists(WiFi_XML.edlWiFiSet_filePath) Then
-            If WiFi_XML.CreateEmptyTable("edlWiFi", WiFi_XML.edlWiFiSet_filePath, New String() {"Description", "Value", "Command", "ComboBox", "Hex", "ReadOnly", "Hide", "IgnoreErr", "ToolTip"}) = False Then
+            If WiFi_XML.CreateEmptyTable("edlWiFi", WiFi_XML.edlWiFiSet_filePath, New String() {"Description", "Value", "Command", "ComboBox", "Hex", "ReadOnly", "Hide", "IgnoreErr", "WrtOnChange", "ToolTip"}) = False Then
                 End
             End If
         End If
         If Not System.IO.File.Exists(WiFi_XML.edlBSNetSet_filePath) Then
-            If WiFi_XML.CreateEmptyTable("edlBSNet", WiFi_XML.edlBSNetSet_filePath, New String() {"Description", "Value", "Command", "ComboBox", "Hex", "ReadOnly", "Hide", "IgnoreErr", "ToolTip"}) = False Then
+            If WiFi_XML.CreateEmptyTable("edlBSNet", WiFi_XML.edlBSNetSet_filePath, New String() {"Description", "Value", "Command", "ComboBox", "Hex", "ReadOnly", "Hide", "IgnoreErr", "WrtOnChange", "ToolTip"}) = False Then
                 End
             End If
         End If
         If Not System.IO.File.Exists(WiFi_XML.edlBSRadioSet_filePath) Then
-            If WiFi_XML.CreateEmptyTable("edlBSRadio", WiFi_XML.edlBSRadioSet_filePath, New String() {"Description", "Value", "Command", "ComboBox", "Hex", "ReadOnly", "Hide", "IgnoreErr", "ToolTip"}) = False Then
+            If WiFi_XML.CreateEmptyTable("edlBSRadio", WiFi_XML.edlBSRadioSet_filePath, New String() {"Description", "Value", "Command", "ComboBox", "Hex", "ReadOnly", "Hide", "IgnoreErr", "WrtOnChange", "ToolTip"}) = False Then
                 End
             End If
         End If
@@ -755,9 +755,8 @@ Public Class frmMain
 
                     End If
                 End If
-                ' ReadOnly and WrtOnChange are both read by column name, so every settings file
-                ' used here needs both columns. DataRow.Item throws for a missing column, and the
-                ' write then ends in the Catch with no further rows sent.
+                ' ReadOnly and WrtOnChange are both read by column name; frmMain_Load creates every
+                ' settings file with both columns.
                 Dim bolReadOnly As Boolean = False
                 If Not IsDBNull(dr.Item("ReadOnly")) Then
                     If dr.Item("ReadOnly") = "Y" Or dr.Item("ReadOnly") = "Yes" Then
@@ -828,7 +827,7 @@ Public Class frmMain
             MsgBox("Error writing out settings" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Write out user settings")
         Finally
             'take unit out of configure mode
-            RFCommandMode(False, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, errDescription, Me.optBSRadioSettings.Checked)
+            RFCommandMode(False, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, errDescription, Me.optRadio.Checked)
             Cursor.Current = Cursors.Default
             EnableControlsUserSettings(True)
         End Try
@@ -1153,7 +1152,7 @@ Public Class frmMain
             MsgBox("Error restoring default settings" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Error restoring defaults")
         Finally
             'take unit out of configure mode
-            RFCommandMode(False, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, xtend_response, Me.optBSRadioSettings.Checked)
+            RFCommandMode(False, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, xtend_response, Me.optRadio.Checked)
             Cursor.Current = Cursors.Default
             EnableControlsUserSettings(True)
         End Try
@@ -1427,7 +1426,7 @@ Public Class frmMain
         Dim strXtendCommand, ErrDescription As String
         Dim ts As UTF8Encoding
         Dim strCommand As String
-        If RFCommandMode(True, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, ErrDescription, Me.optBSRadioSettings.Checked) Then
+        If RFCommandMode(True, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, ErrDescription, Me.optRadio.Checked) Then
             MsgBox("Failed to enter command mode." & vbCrLf & ErrDescription, MsgBoxStyle.Exclamation, "ResetUnit")
         End If
 
