@@ -176,7 +176,8 @@ Public Class frmScanWiFi
                             destRow = dgvWiFiScan.Rows.Count - 1
                             ' The current last row is compared against each earlier row, bottom
                             ' up. A match removes the last row and restarts from the new last row.
-                            ' The loop exits once srcRow reaches 0.
+                            ' Once srcRow reaches 0, the next row up is compared the same way, until
+                            ' destRow reaches 0.
                             Do
                                 srcRow -= 1
                                 Dim _thisRow As DataGridViewRow = dgvWiFiScan.Rows(destRow)
@@ -187,7 +188,8 @@ Public Class frmScanWiFi
                                 End If
                                 If srcRow = 0 Then
                                     destRow -= 1
-                                    If srcRow = 0 Then Exit Do
+                                    srcRow = destRow
+                                    If destRow <= 0 Then Exit Do
                                 End If
                             Loop
 

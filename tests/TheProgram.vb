@@ -66,8 +66,8 @@ Public Class TheProgram
             Dim text = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             If text IsNot Nothing Then
                 Messages.Add(CStr(text.GetValue(f)))
-                Dim buttons = f.Controls.OfType(Of Button)()
-                f.DialogResult = If(buttons.Any(Function(b) b.DialogResult = DialogResult.Yes), DialogResult.Yes, DialogResult.OK)
+                Dim buttons = f.GetType().GetField("msgbox_buttons", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                f.DialogResult = If(buttons.ToString().StartsWith("YesNo"), DialogResult.Yes, DialogResult.OK)
             ElseIf f.GetType() Is GetType(Form) AndAlso f.Controls.OfType(Of TextBox)().Any() Then
                 f.Controls.OfType(Of TextBox)().First().Text = InputText
                 f.DialogResult = DialogResult.OK
