@@ -403,7 +403,10 @@ Public Class frmMain
                     Exit Sub
                 Else
                     'now that user has selected, need to remove the default selection ability, then enable the buttons.
+                    ' Loading keeps a selection change raised by the removal itself from re-entering.
+                    Loading = True
                     Me.cboDeviceSelectUserSet.Items.RemoveAt(0)
+                    Loading = False
                     Me.cboDeviceSelectUserSet.Refresh()
                     ' i was captured before the placeholder was removed, so i - 1 keeps the same
                     ' device selected. Setting SelectedIndex re-enters this handler: the inner
@@ -2052,7 +2055,10 @@ Public Class frmMain
                     Exit Sub
                 Else
                     'now that user has selected, need to remove the default selection ability, then enable the buttons.
+                    ' Loading keeps a selection change raised by the removal itself from re-entering.
+                    Loading = True
                     Me.cboDeviceSelectConvert.Items.RemoveAt(0)
+                    Loading = False
                     Me.cboDeviceSelectConvert.Refresh()
                     Me.cboDeviceSelectConvert.SelectedIndex = i - 1
                     Me.cmdScan4USB2Convert.Visible = True

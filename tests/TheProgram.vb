@@ -60,6 +60,13 @@ Public Class TheProgram
                     End Sub)
     End Sub
 
+    ''' <summary>
+    ''' A click on a control without PerformClick, as the mouse gives it.
+    ''' </summary>
+    Public Shared Sub Click(ByVal control As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
+    End Sub
+
     Private Shared Sub Answer(ByVal main As frmMain, ByVal onDialog As Action(Of Form))
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If f Is main OrElse Not f.Visible Then Continue For

@@ -43,7 +43,9 @@ Public Class UsbTests
     Public Sub ListsUnitsAndChoosesASingleOneAtOnce()
         TheProgram.Attach(<Devices>
                               <Device SerialNumber="WF1" Description="Marathon edlWiFi" PID="E0AC" Kind="WiFi"/>
-                              <Device SerialNumber="NT1" Description="Marathon edlNet" PID="6015" Kind="edlNet"/>
+                              <Device SerialNumber="NT1" Description="Marathon edlNet" PID="6015" Kind="edlNet">
+                                  <Param Name="HN" Value="line1"/>
+                              </Device>
                               <Device SerialNumber="BS1" Description="Marathon Base Station" PID="E0AA" Kind="BaseStation"/>
                               <Device SerialNumber="MD1" Description="MicroDL Reader" PID="E0A8" Kind="MicroDL"/>
                           </Devices>)
@@ -53,6 +55,11 @@ Public Class UsbTests
                        End Sub)
         Assert.Equal({"Please Make Selection", "Marathon edlWiFi - WF1", "Marathon edlNet - NT1", "Marathon Base Station - BS1"},
                      Form.cboDeviceSelectUserSet.Items.Cast(Of Object)().Select(Function(i) i.ToString()))
+        TheProgram.WriteTable(WiFi_XML.edlNetSet_filePath, TheProgram.SettingColumns, "Host name~~HN")
+        TheProgram.Run(Sub() Form.cboDeviceSelectUserSet.SelectedIndex = 2)
+        Assert.Equal("NT1", CType(Form.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN)
+        Assert.Equal(3, Form.cboDeviceSelectUserSet.Items.Count)
+        Assert.Equal("line1", Cell(0).Value)
 
         WriteWiFiSettings()
         TheProgram.Run(Sub() ChooseOnly(WiFiUnit))
