@@ -166,6 +166,8 @@ Module WiFi_XML
 
         'Remove unwanted columns
         ObjDgv.Columns.Clear()
+        ' The grid must not add the data source's columns again beside these.
+        ObjDgv.AutoGenerateColumns = False
         ' Clear above runs outside the Try, so an exception there reaches the caller.
         If OEMView Then
             colDecription.Width = 180

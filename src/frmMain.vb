@@ -197,7 +197,8 @@ Public Class frmMain
             If IsNothing(Me.dgvDefaults.CurrentRow) OrElse Me.dgvDefaults.CurrentRow.IsNewRow Then
                 'do nothing 
             Else
-                Me.dgvDefaults.Rows.Remove(Me.dgvDefaults.CurrentRow)
+                ' The bound row is deleted from its table; under Mono, Rows.Remove leaves it there.
+                CType(Me.dgvDefaults.CurrentRow.DataBoundItem, DataRowView).Delete()
             End If
             If Me.dgvDefaults.RowCount > 1 Then
                 Me.cmdDefaultsDelete.Enabled = True
@@ -606,7 +607,8 @@ Public Class frmMain
             If IsNothing(Me.dgvSettingsFields.CurrentRow) OrElse Me.dgvSettingsFields.CurrentRow.IsNewRow Then
                 'do nothing 
             Else
-                Me.dgvSettingsFields.Rows.Remove(Me.dgvSettingsFields.CurrentRow)
+                ' The bound row is deleted from its table; under Mono, Rows.Remove leaves it there.
+                CType(Me.dgvSettingsFields.CurrentRow.DataBoundItem, DataRowView).Delete()
             End If
             If Me.dgvSettingsFields.RowCount > 1 Then
                 Me.cmdSettingsDelete.Enabled = True

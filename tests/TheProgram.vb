@@ -47,6 +47,7 @@ Public Class TheProgram
     ''' </summary>
     Public Shared Sub Run(ByVal action As Action, Optional ByVal onDialog As Action(Of Form) = Nothing)
         Dim main As frmMain = Form
+        Dim failure As Exception = Nothing
         Messages.Clear()
         main.Invoke(Sub()
                         Dim answering As New Windows.Forms.Timer With {.Interval = 200}
@@ -54,10 +55,13 @@ Public Class TheProgram
                         answering.Start()
                         Try
                             action()
+                        Catch ex As Exception
+                            failure = ex
                         Finally
                             answering.Dispose()
                         End Try
                     End Sub)
+        If failure IsNot Nothing Then Throw New Exception("the step failed", failure)
     End Sub
 
     ''' <summary>
