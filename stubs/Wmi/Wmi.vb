@@ -28,8 +28,8 @@ Namespace System.Management
     End Class
 
     ''' <summary>
-    ''' An adapter's configuration: ipEnabled, and IPAddress with IPSubnet in the same order (an
-    ''' IPv4 address with its mask, an IPv6 address with its prefix length), as WMI gives them.
+    ''' An adapter's configuration: ipEnabled, and IPAddress with IPSubnet in the same order, as WMI
+    ''' gives them (Mono knows no prefix length: an IPv6 address gets 0.0.0.0).
     ''' </summary>
     Public Class ManagementObject
         Private ReadOnly properties As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
@@ -37,8 +37,7 @@ Namespace System.Management
         Friend Sub New(ByVal addresses As UnicastIPAddressInformationCollection)
             properties("ipEnabled") = addresses.Count > 0
             properties("IPAddress") = addresses.Select(Function(a) a.Address.ToString()).ToArray()
-            properties("IPSubnet") = addresses.Select(Function(a) If(a.Address.AddressFamily = AddressFamily.InterNetwork,
-                a.IPv4Mask.ToString(), a.PrefixLength.ToString())).ToArray()
+            properties("IPSubnet") = addresses.Select(Function(a) a.IPv4Mask.ToString()).ToArray()
         End Sub
 
         Default Public ReadOnly Property Item(ByVal propertyName As String) As Object
