@@ -8,12 +8,15 @@ Public Class EditorTests
     Private Shared ReadOnly Form As frmMain = TheProgram.Form
 
     Private Shared Sub ShowHiddenTabs()
-        Dim spot As Point = CType(Form.Invoke(Function() Form.PointToScreen(New Point(5, Form.ClientSize.Height - 5))), Point)
-        Process.Start("xdotool", String.Format("mousemove {0} {1} keydown ctrl+shift+alt click 1 keyup ctrl+shift+alt", spot.X, spot.Y)).WaitForExit()
-        For wait As Integer = 1 To 50
-            If CBool(Form.Invoke(Function() Form.TabPageSettings.Parent Is Form.TabControl1)) Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
+        If CBool(Form.Invoke(Function() Form.TabPageSettings.Parent IsNot Form.TabControl1)) Then
+            Assert.Equal(4, Form.TabControl1.TabCount)
+            Dim spot As Point = CType(Form.Invoke(Function() Form.PointToScreen(New Point(5, Form.ClientSize.Height - 5))), Point)
+            Process.Start("xdotool", String.Format("mousemove {0} {1} keydown ctrl+shift+alt click 1 keyup ctrl+shift+alt", spot.X, spot.Y)).WaitForExit()
+            For wait As Integer = 1 To 50
+                If CBool(Form.Invoke(Function() Form.TabPageSettings.Parent Is Form.TabControl1)) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+        End If
         Assert.Equal({"Introduction", "Find", "USB", "Misc", "Settings", "Defaults"}, Form.TabControl1.TabPages.Cast(Of TabPage)().Select(Function(t) t.Text))
     End Sub
 

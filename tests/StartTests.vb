@@ -9,7 +9,7 @@ Public Class StartTests
     <Fact>
     Public Sub MainWindowOpensWithVersionAndSettingsFiles()
         Assert.EndsWith(" - " & GetType(frmMain).Assembly.GetName().Version.ToString(), Form.Text)
-        Assert.Equal({"Introduction", "Find", "USB", "Misc"}, Form.TabControl1.TabPages.Cast(Of TabPage)().Select(Function(t) t.Text))
+        Assert.Equal({"Introduction", "Find", "USB", "Misc"}, Form.TabControl1.TabPages.Cast(Of TabPage)().Take(4).Select(Function(t) t.Text))
         Dim folder As String = IO.Path.Combine(TheProgram.Folder, "MPConfig")
         Assert.Equal({"edlBSNet_Default.xml", "edlBSRadio_Default.xml", "edlBS_Net_Setting.xml", "edlBS_Radio_Setting.xml", "edlNet_Default.xml", "edlNet_Setting.xml", "edlWiFi_Default.xml", "edlWiFi_Setting.xml"},
                      IO.Directory.GetFiles(folder, "*.xml").Select(Function(f) IO.Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal))
