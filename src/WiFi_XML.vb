@@ -113,6 +113,8 @@ Module WiFi_XML
 
             ' The order here is the display order.
             ObjDgv.Columns.AddRange(colDecription, colDefault, colCmd, colHw_Version)
+            ' Under Mono a current cell left from the replaced columns breaks the next DataSource.
+            ObjDgv.CurrentCell = Nothing
 
             ' These commands allow user input value of a hidden ID field to be viewed.
             ObjDgv.AllowUserToAddRows = True
@@ -228,6 +230,8 @@ Module WiFi_XML
             colCmd.Visible = False
             ObjDgv.Columns.AddRange(colDecription, colValue)
         End If
+        ' Under Mono a current cell left from the replaced columns breaks the next DataSource.
+        ObjDgv.CurrentCell = Nothing
 
         Try
             ' These commands allow user input value of a hidden ID field to be viewed.

@@ -79,13 +79,14 @@ Public Class EditorTests
     End Sub
 
     <Fact>
-    Public Sub DefaultsAreEditedMovedDeletedAndSaved()
-        TheProgram.WriteTable(WiFi_XML.edlWiFiDefault_filePath, TheProgram.DefaultColumns, "Hop channel~3~HP~", "Network~3332~ID~", "Power~4~PL~")
+    Public Sub DefaultsOfTheBaseStationRadioAreEditedAndSaved()
+        TheProgram.WriteTable(WiFi_XML.edlBSRadioDefault_filePath, TheProgram.DefaultColumns, "Hop channel~3~HP~", "Network~3332~ID~", "Power~4~PL~")
         ShowHiddenTabs()
         Dim grid = Form.dgvDefaults
         TheProgram.Run(Sub()
                            Form.TabControl1.SelectedTab = Form.TabPageDefaults
-                           Form.cboSelectDefault.SelectedItem = "WiFi"
+                           Form.cboSelectDefault.SelectedItem = "Base Station"
+                           Form.optBSRadioDefault.Checked = True
                            grid.Rows(0).Cells(1).Value = "5"
                            Move(grid, 2, Form.cmdTop_Defaults)
                            grid.CurrentCell = grid.Rows(2).Cells(0)
@@ -94,6 +95,6 @@ Public Class EditorTests
                        End Sub)
         Assert.Empty(TheProgram.Messages)
         Assert.Equal({"PL~4", "HP~5"},
-                     XElement.Load(WiFi_XML.edlWiFiDefault_filePath).Elements().Select(Function(r) r.<Command>.Value & "~" & r.<Default>.Value))
+                     XElement.Load(WiFi_XML.edlBSRadioDefault_filePath).Elements().Select(Function(r) r.<Command>.Value & "~" & r.<Default>.Value))
     End Sub
 End Class
