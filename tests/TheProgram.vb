@@ -99,6 +99,15 @@ Public Class TheProgram
         Return XElement.Load(IO.Path.Combine(Folder, "devices.xml")).Elements("Device").First(Function(d) d.@SerialNumber = serialNumber)
     End Function
 
+    ''' <summary>
+    ''' Changes a parameter of an attached unit behind the program's back, as another tool would.
+    ''' </summary>
+    Public Shared Sub ChangeParam(ByVal serialNumber As String, ByVal name As String, ByVal value As String)
+        Dim devices = Unit(serialNumber).Parent
+        devices.Elements("Device").First(Function(d) d.@SerialNumber = serialNumber).Elements("Param").Single(Function(p) p.@Name = name).@Value = value
+        Attach(devices)
+    End Sub
+
     Public Shared Function Param(ByVal serialNumber As String, ByVal name As String, Optional ByVal path As String = Nothing) As String
         Return Unit(serialNumber).Elements("Param").Where(Function(p) p.@Name = name AndAlso p.@Path = path).Select(Function(p) p.@Value).FirstOrDefault()
     End Function

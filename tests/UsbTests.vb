@@ -98,9 +98,7 @@ Public Class UsbTests
     Public Sub WriteOutSendsChangedWritableRowsAndReadsThemBack()
         WriteWiFiSettings()
         TheProgram.Run(Sub() ChooseOnly(WiFiUnit))
-        Dim changedElsewhere = TheProgram.Unit("WF1").Parent
-        changedElsewhere.Elements("Device").Elements("Param").Single(Function(p) p.@Name = "EE").@Value = "1"
-        TheProgram.Attach(changedElsewhere)
+        TheProgram.ChangeParam("WF1", "EE", "1")
         TheProgram.Run(Sub()
                            Cell(0).Value = "office"
                            Cell(1).Value = "9751"
@@ -189,9 +187,7 @@ Public Class UsbTests
         Assert.Equal("edlnet", TheProgram.Param("NT1", "HN"))
         Assert.Equal("edlnet", Cell(0).Value)
 
-        Dim changedElsewhere = TheProgram.Unit("NT1").Parent
-        changedElsewhere.Elements("Device").Elements("Param").Single(Function(p) p.@Name = "HN").@Value = "line3"
-        TheProgram.Attach(changedElsewhere)
+        TheProgram.ChangeParam("NT1", "HN", "line3")
         TheProgram.Run(Sub() Form.cmdResetUnit.PerformClick())
         Assert.Empty(TheProgram.Messages)
         Assert.Equal("line3", Cell(0).Value)

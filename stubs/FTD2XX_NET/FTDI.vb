@@ -184,28 +184,40 @@ Public Class FTDI
         Return CType([Enum].Parse(GetType(FT_DEVICE), unit.@Chip), FT_DEVICE)
     End Function
 
-    Public Function ReadFT232BEEPROM(ByVal ee232b As FT232B_EEPROM_STRUCTURE) As FT_STATUS
+    ''' <summary>
+    ''' The status of an EEPROM call, which needs an open unit of that chip.
+    ''' </summary>
+    Private Function EepromStatus(ByVal needed As FT_DEVICE) As FT_STATUS
         If unit Is Nothing Then Return FT_STATUS.FT_DEVICE_NOT_OPENED
-        If Chip() <> FT_DEVICE.FT_DEVICE_BM Then Return FT_STATUS.FT_INVALID_PARAMETER
-        ee232b.ProductID = Convert.ToUInt16(unit.@PID, 16)
-        ee232b.SerialNumber = unit.@SerialNumber
+        If Chip() <> needed Then Return FT_STATUS.FT_INVALID_PARAMETER
         Return FT_STATUS.FT_OK
+    End Function
+
+    Public Function ReadFT232BEEPROM(ByVal ee232b As FT232B_EEPROM_STRUCTURE) As FT_STATUS
+        Dim status As FT_STATUS = EepromStatus(FT_DEVICE.FT_DEVICE_BM)
+        If status = FT_STATUS.FT_OK Then
+            ee232b.ProductID = Convert.ToUInt16(unit.@PID, 16)
+            ee232b.SerialNumber = unit.@SerialNumber
+        End If
+        Return status
     End Function
 
     Public Function ReadXSeriesEEPROM(ByVal eeX As FT_XSERIES_EEPROM_STRUCTURE) As FT_STATUS
-        If unit Is Nothing Then Return FT_STATUS.FT_DEVICE_NOT_OPENED
-        If Chip() <> FT_DEVICE.FT_DEVICE_X_SERIES Then Return FT_STATUS.FT_INVALID_PARAMETER
-        eeX.ProductID = Convert.ToUInt16(unit.@PID, 16)
-        eeX.SerialNumber = unit.@SerialNumber
-        Return FT_STATUS.FT_OK
+        Dim status As FT_STATUS = EepromStatus(FT_DEVICE.FT_DEVICE_X_SERIES)
+        If status = FT_STATUS.FT_OK Then
+            eeX.ProductID = Convert.ToUInt16(unit.@PID, 16)
+            eeX.SerialNumber = unit.@SerialNumber
+        End If
+        Return status
     End Function
 
     Public Function WriteFT232BEEPROM(ByVal ee232b As FT232B_EEPROM_STRUCTURE) As FT_STATUS
-        If unit Is Nothing Then Return FT_STATUS.FT_DEVICE_NOT_OPENED
-        If Chip() <> FT_DEVICE.FT_DEVICE_BM Then Return FT_STATUS.FT_INVALID_PARAMETER
-        unit.@PID = ee232b.ProductID.ToString("X4")
-        Save()
-        Return FT_STATUS.FT_OK
+        Dim status As FT_STATUS = EepromStatus(FT_DEVICE.FT_DEVICE_BM)
+        If status = FT_STATUS.FT_OK Then
+            unit.@PID = ee232b.ProductID.ToString("X4")
+            Save()
+        End If
+        Return status
     End Function
 
     Public Function GetRxBytesAvailable(ByRef RxQueue As UInteger) As FT_STATUS
