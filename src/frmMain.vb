@@ -1536,6 +1536,7 @@ Public Class frmMain
         Try
             moc = mc.GetInstances()
             Cursor.Current = Cursors.WaitCursor
+            Me.cboAddress.Items.Clear()
 
             For Each mo In moc
                 If mo.Item("ipEnabled") = True Then

@@ -29,23 +29,9 @@ Public Class mainui
         If bcol Is Nothing Then Exit Sub
 
         Dim cnt As Integer = 0
-        listv.Clear()
         Control.CheckForIllegalCrossThreadCalls = False
-        sbar.Panels(0).Text = "Scanning..."
-
-        'setup list with columns
-
-        For Each title As String In New String() {"IP Address", "MAC Address"}
-            Dim col As New ColumnHeader
-            col.Text = title
-            listv.Columns.Add(col)
-        Next
-
-        listv.Columns(0).Width = listv.Width / 2
-        ' A width of -2 makes the last column fill the remaining width.
-        listv.Columns(1).Width = -2
-
-        sbar.Panels(0).Text = "Scanning for MAC..."
+        ' The controls are changed on the window's own thread; the scan stays on this one.
+        listv.Invoke(New MethodInvoker(AddressOf SetUpList))
 
         For Each ip As String In bcol 'this loop calls the GetMACUI class
 
@@ -78,8 +64,31 @@ Public Class mainui
         End While
         Console.WriteLine("threadcount =" & ThdCnt)
         Console.WriteLine("maxCnt =" & tcMax)
+        listv.Invoke(New MethodInvoker(AddressOf FillList))
+L0:
+        listv.Invoke(New MethodInvoker(AddressOf Terminate))
+    End Sub
 
+    Private Sub SetUpList()
+        listv.Clear()
+        sbar.Panels(0).Text = "Scanning..."
 
+        'setup list with columns
+
+        For Each title As String In New String() {"IP Address", "MAC Address"}
+            Dim col As New ColumnHeader
+            col.Text = title
+            listv.Columns.Add(col)
+        Next
+
+        listv.Columns(0).Width = listv.Width / 2
+        ' A width of -2 makes the last column fill the remaining width.
+        listv.Columns(1).Width = -2
+
+        sbar.Panels(0).Text = "Scanning for MAC..."
+    End Sub
+
+    Private Sub FillList()
         Dim lv As ListViewItem
         Dim lvsi As ListViewItem.ListViewSubItem
 
@@ -91,19 +100,21 @@ Public Class mainui
             lv = New ListViewItem(CType(lc.LC.GetKey(i), String))
             ' With OnlyMP False, every address pair is listed.
             If IsMarathonProduct(CType(lc.LC.GetByIndex(i), String)) = True Or OnlyMP = False Then  'only show ethernet products
-                listv.Items.Add(lv)
                 lvsi = New ListViewItem.ListViewSubItem
                 lvsi.Text = CType(lc.LC.GetByIndex(i), String)
                 lv.SubItems.Add(lvsi)
+                listv.Items.Add(lv)
             End If
         Next
 
 
         listv.Columns(0).Width = listv.Width / 2
         listv.Columns(1).Width = -2
-' Reached after the list is filled and on any error trapped by On Error, so the button and cursor
-' are restored in both cases.
-L0:
+    End Sub
+
+    ' Reached after the list is filled and on any error trapped by On Error, so the button and
+    ' cursor are restored in both cases.
+    Private Sub Terminate()
         sbar.Panels(0).Text = "Terminated"
         cmdFind.Enabled = True
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default

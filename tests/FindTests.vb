@@ -45,14 +45,31 @@ Public Class FindTests
         Loop
     End Sub
 
+    ''' <summary>
+    ''' A real mouse click at a point of the list, as a user gives it, and the time to take it.
+    ''' </summary>
+    Private Shared Sub ClickList(ByVal point As Func(Of Point))
+        Dim spot As Point = CType(Form.Invoke(Function() Form.listv.PointToScreen(point())), Point)
+        Process.Start("xdotool", String.Format("mousemove {0} {1} click 1", spot.X, spot.Y)).WaitForExit()
+        Threading.Thread.Sleep(1000)
+    End Sub
+
+    Private Shared Sub ClickHeader(ByVal column As Integer)
+        ClickList(Function() New Point(Form.listv.Columns.Cast(Of ColumnHeader)().Take(column).Sum(Function(c) c.Width) + 20, Form.listv.Items(0).Bounds.Top \ 2))
+    End Sub
+
     <Fact>
-    Public Sub ListsEachAddressOfThisComputerWithItsMaskAndMac()
+    Public Sub ListsEachAddressOfThisComputerOnceWithItsMaskAndMac()
         TheProgram.Run(Sub()
+                           Form.TabControl1.SelectedIndex = 0
+                           Form.TabControl1.SelectedIndex = 1
                            Form.TabControl1.SelectedIndex = 0
                            Form.TabControl1.SelectedIndex = 1
                            Form.cboAddress.SelectedIndex = Form.cboAddress.Items.Cast(Of Object)().ToList().FindIndex(Function(a) a.ToString() = "10.213.77.1")
                        End Sub)
         Assert.Empty(TheProgram.Messages)
+        Dim addresses = Form.cboAddress.Items.Cast(Of Object)().Select(Function(a) a.ToString()).ToList()
+        Assert.Equal(addresses.Distinct(), addresses)
         Assert.Equal("10.213.77.1", Form.cboAddress.Text)
         Assert.Equal("255.255.255.0", Form.txtMask.Text)
         Assert.Equal("0a:00:00:00:00:01", Form.lblMAC.Text)
@@ -65,14 +82,15 @@ Public Class FindTests
         Assert.Equal({"10.213.77.1 0a:00:00:00:00:01", "10.213.77.2 00:50:c2:ac:61:01", "10.213.77.3 02:00:00:00:00:03"}, Rows())
         Assert.Equal("Terminated", Form.SBar.Panels(0).Text)
 
-        Dim clickHeader = Sub(column As Integer) TheProgram.Run(
-            Sub() GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form.listv, {New ColumnClickEventArgs(column)}))
-        clickHeader(0)
+        ClickHeader(0)
         Assert.Equal({"10.213.77.1", "10.213.77.2", "10.213.77.3"}, Rows().Select(Function(r) r.Split(" "c)(0)))
-        clickHeader(0)
+        ClickHeader(0)
         Assert.Equal({"10.213.77.3", "10.213.77.2", "10.213.77.1"}, Rows().Select(Function(r) r.Split(" "c)(0)))
-        clickHeader(1)
+        ClickHeader(1)
         Assert.Equal({"10.213.77.2", "10.213.77.3", "10.213.77.1"}, Rows().Select(Function(r) r.Split(" "c)(0)))
+
+        Discover(False)
+        Assert.Equal({"10.213.77.2 00:50:c2:ac:61:01", "10.213.77.3 02:00:00:00:00:03", "10.213.77.1 0a:00:00:00:00:01"}, Rows())
     End Sub
 
     <Fact>
@@ -82,15 +100,18 @@ Public Class FindTests
     End Sub
 
     <Fact>
-    Public Sub AClickOnARowAsksForItsPageWhichNoBrowserServesHere()
+    Public Sub AClickOnARowSelectsItAndAsksForItsPageWhichNoBrowserServesHere()
         Discover(True)
-        Dim failure = Assert.Throws(Of Exception)(Sub() TheProgram.Run(Sub()
-                                                                           Form.listv.Items(0).Selected = True
-                                                                           TheProgram.Click(Form.listv)
-                                                                       End Sub))
-        Dim noBrowser = Assert.IsType(Of ComponentModel.Win32Exception)(failure.InnerException.InnerException)
+        Assert.Equal("Terminated", Form.SBar.Panels(0).Text)
+        TheProgram.Failures.Clear()
+        ClickList(Function() Form.listv.Items(0).Bounds.Location + New Size(10, 5))
+        Assert.Equal({0}, Form.listv.SelectedIndices.Cast(Of Integer)())
+        Dim noBrowser = Assert.IsType(Of ComponentModel.Win32Exception)(Assert.Single(TheProgram.Failures))
         Assert.Contains("Process.Start", noBrowser.StackTrace)
         Assert.Contains("listv_Click", noBrowser.StackTrace)
+        ' The exception left the mouse captured by Mono's item area of the list, as no program goes
+        ' on here to release it.
+        TheProgram.Run(Sub() CType(GetType(ListView).GetField("item_control", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form.listv), Control).Capture = False)
     End Sub
 
     <Fact>

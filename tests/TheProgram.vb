@@ -12,6 +12,11 @@ Public Class TheProgram
     Public Shared ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
     Public Shared ReadOnly Messages As New List(Of String)
     Public Shared InputText As String = ""
+    ''' <summary>
+    ''' The exceptions that a step left to the program's message loop, where the user's own clicks
+    ''' land; Mono would end the program on them.
+    ''' </summary>
+    Public Shared ReadOnly Failures As New List(Of Exception)
     Private Shared started As frmMain
 
     ''' <summary>
@@ -27,7 +32,10 @@ Public Class TheProgram
     Private Shared Sub Start()
         Environment.SetEnvironmentVariable("FTDI_DEVICES", IO.Path.Combine(Folder, "devices.xml"))
         If IO.Directory.Exists(IO.Path.Combine(Folder, "MPConfig")) Then IO.Directory.Delete(IO.Path.Combine(Folder, "MPConfig"), True)
-        Dim ui As New Thread(Sub() Global.Marathon_Configuration_Application.My.MyApplication.Main(New String() {}))
+        Dim ui As New Thread(Sub()
+                                 AddHandler Application.ThreadException, Sub(sender, e) Failures.Add(e.Exception)
+                                 Global.Marathon_Configuration_Application.My.MyApplication.Main(New String() {})
+                             End Sub)
         ui.SetApartmentState(ApartmentState.STA)
         ui.IsBackground = True
         ui.Start()
