@@ -600,8 +600,15 @@ Public Class dqUSB_IO
             Exit Function
         End If
 
-        ' Only the FT232B EEPROM write is issued here, whatever the chip type.
-        FT_Status = ftdi.WriteFT232BEEPROM(ObjEE_Struct)
+        ' The EEPROM of the unit's own chip is written, as GetPID reads it.
+        Dim ft_type As FTDI.FT_DEVICE
+        FT_Status = ftdi.GetDeviceType(ft_type)
+        Select Case ft_type
+            Case FTDI.FT_DEVICE.FT_DEVICE_X_SERIES
+                FT_Status = ftdi.WriteXSeriesEEPROM(ObjEE_StructX)
+            Case FTDI.FT_DEVICE.FT_DEVICE_BM
+                FT_Status = ftdi.WriteFT232BEEPROM(ObjEE_Struct)
+        End Select
 
         If FT_Status <> FTDI.FT_STATUS.FT_OK Then
             errDesc = "Failed to SetPID. " & CStr(FT_Status) & " :" & FT_Status.ToString()

@@ -407,6 +407,7 @@ Public Class frmMain
                     ' Loading keeps a selection change raised by the removal itself from re-entering.
                     Loading = True
                     Me.cboDeviceSelectUserSet.Items.RemoveAt(0)
+                    Me.cboDeviceSelectUserSet.SelectedIndex = -1
                     Loading = False
                     Me.cboDeviceSelectUserSet.Refresh()
                     ' i was captured before the placeholder was removed, so i - 1 keeps the same
@@ -1857,6 +1858,7 @@ Public Class frmMain
             If InStr(strResults, "I/ERROR") Then
                 If ignoreError Then
                     'do nothing (just pass to the next setting)
+                    RetriveEdlNetSettings = False
                 Else
                     Dim j As Integer = InStr(strResults, "I/ERROR")
                     MsgBox("Error retrieving settings" & vbCrLf & "Command= " & c1 & vbCrLf & Mid(strResults, j), MsgBoxStyle.Exclamation, "RetriveEdlRadioSettings")
@@ -2016,11 +2018,12 @@ Public Class frmMain
         ft.ObjEE_Struct.SerialNumber = ""
         ft.ObjEE_StructX.SerialNumber = ""
         Call ft.GetPID(CType(Me.cboDeviceSelectConvert.SelectedItem, USB_Obj).SN, ft.ObjEE_Struct, ft.ObjEE_StructX)
-        If ft.ObjEE_Struct.ProductID = 57512 Then
+        If ft.ObjEE_Struct.ProductID = 57512 Or ft.ObjEE_StructX.ProductID = 57512 Then
             ft.ObjEE_Struct.ProductID = 24577
         Else
             ft.ObjEE_Struct.ProductID = 24597
         End If
+        ft.ObjEE_StructX.ProductID = ft.ObjEE_Struct.ProductID
 
         If Not ft.SetPID(CType(Me.cboDeviceSelectConvert.SelectedItem, USB_Obj).SN, ft.ObjEE_Struct, ft.ObjEE_StructX) Then
             'Failed to reset device. (error message for codition is displayed internally)
@@ -2061,6 +2064,7 @@ Public Class frmMain
                     ' Loading keeps a selection change raised by the removal itself from re-entering.
                     Loading = True
                     Me.cboDeviceSelectConvert.Items.RemoveAt(0)
+                    Me.cboDeviceSelectConvert.SelectedIndex = -1
                     Loading = False
                     Me.cboDeviceSelectConvert.Refresh()
                     Me.cboDeviceSelectConvert.SelectedIndex = i - 1

@@ -10,20 +10,26 @@ Public Class MiscTests
         Return Form.cboDeviceSelectConvert.Items.Cast(Of Object)().Select(Function(i) i.ToString())
     End Function
 
-    Private Shared Sub Convert(ByVal description As String)
+    ''' <summary>
+    ''' Chooses the unit on tab Misc and converts it where it can be; returns what the box showed.
+    ''' </summary>
+    Private Shared Function Convert(ByVal description As String) As String
+        Dim shown As String = Nothing
         TheProgram.Run(Sub()
                            Form.TabControl1.SelectedIndex = 0
                            Form.TabControl1.SelectedIndex = 3
                            Form.cboDeviceSelectConvert.SelectedIndex = Listed().ToList().FindIndex(Function(i) i.StartsWith(description))
+                           shown = Form.cboDeviceSelectConvert.Text
                            If Form.cmdUpdatePID.Enabled Then Form.cmdUpdatePID.PerformClick()
                        End Sub)
-    End Sub
+        Return shown
+    End Function
 
     <Fact>
-    Public Sub ConvertsUnitsWithACustomPidToTheDefaultOne()
+    Public Sub ConvertsUnitsWithACustomPidOfEitherChipToTheDefaultOne()
         TheProgram.Attach(<Devices>
                               <Device SerialNumber="MD1" Description="MicroDL Reader" PID="E0A8" Kind="MicroDL"/>
-                              <Device SerialNumber="NT1" Description="Marathon edlNet" PID="E0AD" Kind="edlNet"/>
+                              <Device SerialNumber="NT1" Description="Marathon edlNet" PID="E0AD" Kind="edlNet" Chip="FT_DEVICE_X_SERIES"/>
                               <Device SerialNumber="DC1" Description="Marathon Data Cable" PID="6001" Kind="DataCable"/>
                           </Devices>)
         Convert("MicroDL Reader")
@@ -33,7 +39,7 @@ Public Class MiscTests
                      TheProgram.Messages)
         Assert.Empty(Listed())
 
-        Convert("Marathon edlNet")
+        Assert.Equal("Marathon edlNet - NT1 - E0AD= Custom PID", Convert("Marathon edlNet"))
         Assert.Equal("6015", TheProgram.Unit("NT1").@PID)
 
         Convert("Marathon Data Cable")

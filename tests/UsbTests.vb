@@ -58,6 +58,7 @@ Public Class UsbTests
         TheProgram.WriteTable(WiFi_XML.edlNetSet_filePath, TheProgram.SettingColumns, "Host name~~HN")
         TheProgram.Run(Sub() Form.cboDeviceSelectUserSet.SelectedIndex = 2)
         Assert.Equal("NT1", CType(Form.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN)
+        Assert.Equal("Marathon edlNet - NT1", Form.cboDeviceSelectUserSet.Text)
         Assert.Equal(3, Form.cboDeviceSelectUserSet.Items.Count)
         Assert.Equal("line1", Cell(0).Value)
 
@@ -89,7 +90,8 @@ Public Class UsbTests
     Public Sub ReadStopsAtARowTheUnitDoesNotHoldUnlessItIgnoresErrors()
         TheProgram.WriteTable(WiFi_XML.edlWiFiSet_filePath, TheProgram.SettingColumns, "SSID~~ID", "Not on this unit~~XX", "Port~~C0")
         TheProgram.Run(Sub() ChooseOnly(WiFiUnit))
-        Assert.Equal({"Error retrieving settings" & vbCrLf & "Command= XX"}, TheProgram.Messages)
+        ' Choosing a unit reads it twice: the handler selects it again once the placeholder is gone.
+        Assert.Equal({"Error retrieving settings" & vbCrLf & "Command= XX", "Error retrieving settings" & vbCrLf & "Command= XX"}, TheProgram.Messages)
         Assert.Equal("plant", Cell(0).Value)
         Assert.Equal("", Cell(2).Value)
     End Sub
@@ -170,19 +172,23 @@ Public Class UsbTests
     End Sub
 
     <Fact>
-    Public Sub EdlNetIsWrittenRestoredAndResetThenReadBack()
-        TheProgram.WriteTable(WiFi_XML.edlNetSet_filePath, TheProgram.SettingColumns, "Host name~~HN", "Remote port~~RP1~~~Y")
+    Public Sub EdlNetIsReadPastAnIgnoredRowWrittenRestoredAndResetThenReadBack()
+        TheProgram.WriteTable(WiFi_XML.edlNetSet_filePath, TheProgram.SettingColumns, "Host name~~HN", "Not on this unit~~ZZ~~~~~Y~Y", "Remote port~~RP1~~~Y", "Location~~LC~~~~~~Y")
         TheProgram.WriteTable(WiFi_XML.edlNetDefault_filePath, TheProgram.DefaultColumns, "Host name~edlnet~HN~")
         TheProgram.Run(Sub()
                            ChooseOnly(<Device SerialNumber="NT1" Description="Marathon edlNet" PID="E0AD" Kind="edlNet">
                                           <Param Name="HN" Value="line1"/>
                                           <Param Name="RP1" Value="502"/>
+                                          <Param Name="LC" Value="bay1"/>
                                       </Device>)
                            Cell(0).Value = "line2"
+                           Cell(3).Value = "bay2"
                            Form.cmdWriteUser.PerformClick()
                        End Sub)
+        Assert.Empty(TheProgram.Messages)
         Assert.Equal("line2", TheProgram.Param("NT1", "HN"))
-        Assert.Equal("502", Cell(1).Value)
+        Assert.Equal("bay2", TheProgram.Param("NT1", "LC"))
+        Assert.Equal("502", Cell(2).Value)
         TheProgram.Run(Sub() Form.cmdRestoreDefaultSettings.PerformClick())
         Assert.Equal("edlnet", TheProgram.Param("NT1", "HN"))
         Assert.Equal("edlnet", Cell(0).Value)

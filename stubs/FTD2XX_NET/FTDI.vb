@@ -212,9 +212,20 @@ Public Class FTDI
     End Function
 
     Public Function WriteFT232BEEPROM(ByVal ee232b As FT232B_EEPROM_STRUCTURE) As FT_STATUS
-        Dim status As FT_STATUS = EepromStatus(FT_DEVICE.FT_DEVICE_BM)
+        Return WriteProductID(FT_DEVICE.FT_DEVICE_BM, ee232b.ProductID)
+    End Function
+
+    Public Function WriteXSeriesEEPROM(ByVal eeX As FT_XSERIES_EEPROM_STRUCTURE) As FT_STATUS
+        Return WriteProductID(FT_DEVICE.FT_DEVICE_X_SERIES, eeX.ProductID)
+    End Function
+
+    ''' <summary>
+    ''' Stores the product id that an EEPROM write of that chip gives the open unit.
+    ''' </summary>
+    Private Function WriteProductID(ByVal needed As FT_DEVICE, ByVal productID As UShort) As FT_STATUS
+        Dim status As FT_STATUS = EepromStatus(needed)
         If status = FT_STATUS.FT_OK Then
-            unit.@PID = ee232b.ProductID.ToString("X4")
+            unit.@PID = productID.ToString("X4")
             Save()
         End If
         Return status
