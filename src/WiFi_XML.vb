@@ -109,6 +109,8 @@ Module WiFi_XML
         Try
             'Remove unwanted columns
             ObjDgv.Columns.Clear()
+            ' The grid must not add the data source's columns again beside these.
+            ObjDgv.AutoGenerateColumns = False
 
 
             ' The order here is the display order.

@@ -289,139 +289,143 @@ Public Class frmScanWiFi
             Call EnableControl(False)
             Dim iRowNum As Object = dgvWiFiScan.CurrentRow.Index
             Dim strSSID As Object = dgvWiFiScan.Item(0, iRowNum).Value
-            ' A value that fails to parse becomes 0. The join steps below run only for a nonzero
-            ' code.
+            ' A value that fails to parse becomes 0, which is joined as an open access point.
             Integer.TryParse(dgvWiFiScan.Item(3, iRowNum).Value, intSecurity)
 
+            Dim strPassWd As String = ""
             If intSecurity <> 0 Then
-                Dim strPassWd As String = InputBox("Security Password:", "Security Key - " & strSSID, _
+                strPassWd = InputBox("Security Password:", "Security Key - " & strSSID, _
                                                   "", -1, -1)
                 Me.Refresh()
                 Application.DoEvents()
-                ' InputBox returns an empty string on Cancel as well, so both cases end here.
-                If strPassWd <> "" Then
+            End If
+            ' InputBox returns an empty string on Cancel as well, so both cases end here.
+            If strPassWd <> "" Or intSecurity = 0 Then
 
-                    bSendData = CreateCmdBArray_WiFi("PK" & strPassWd)
-                    ReDim bReadData(3)
+                bSendData = CreateCmdBArray_WiFi("PK" & strPassWd)
+                ReDim bReadData(3)
 
-                    If RFCommandModeRF(True, _WiFiUSB_SN, strReply) Then
-                        MsgBox("Error entering command mode." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access point")
-                        Exit Sub
-                    End If
+                If RFCommandModeRF(True, _WiFiUSB_SN, strReply) Then
+                    MsgBox("Error entering command mode." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access point")
+                    Exit Sub
+                End If
 
+                ' No key is sent for an open access point.
+                strData = "OK"
+                If intSecurity <> 0 Then
                     If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Then
                         MsgBox("Error during Security Key command." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access point")
                     End If
                     strData = u8UART.GetString(bReadData).Trim
+                End If
 
-                    ' Once the key is accepted, the SSID and encryption type are sent, then AC
-                    ' applies the new settings.
-                    If (strData = "OK") Then
-                        Windows.Forms.Cursor.Current = Cursors.WaitCursor
+                ' Once the key is accepted, the SSID and encryption type are sent, then AC
+                ' applies the new settings.
+                If (strData = "OK") Then
+                    Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-                        bSendData = CreateCmdBArray_WiFi("ID" & strSSID)
-                        If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (strData <> "OK") Then
-                            MsgBox("Failed to set SSID." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
-                            Exit Sub
-                        End If
-
-                        'The the encryption type
-                        bSendData = CreateCmdBArray_WiFi("EE" & intSecurity.ToString)
-                        If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (strData <> "OK") Then
-                            MsgBox("Failed to set encryption." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
-                            Exit Sub
-                        End If
-
-                        bSendData = CreateCmdBArray_WiFi("AC")
-                        If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (strData <> "OK") Then
-                            MsgBox("Failed to active new settings." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
-                            Exit Sub
-                        End If
-
-
-                        ' The join may take up to 400 s. A numeric status is accepted only before
-                        ' tMid. After that, command mode is cycled and tMid moves 60 s ahead. The
-                        ' first window is 80 s.
-                        Dim tEnd As Date = Now.AddSeconds(400)
-                        Dim tMid As Date = Now.AddSeconds(80)
-                        Dim tStart As Date = Now
-                        Dim Percent As Single
-                        pbarConnection.Value = 0
-                        pbarConnection.Visible = True
-                        pbarConnection.Update()
-                        Do
-                            Threading.Thread.Sleep(200)
-                            If Now > tEnd Then
-                                MsgBox("Timeout while attempting to connect to the access point", MsgBoxStyle.Exclamation, "Select Access Point")
-                                Exit Sub
-                            End If
-                            strData = "123456"
-                            ReDim bReadData(100)
-                            bSendData = CreateCmdBArray_WiFi("AI")
-                            If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Then
-                                MsgBox("Error with Association status command." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
-                                Exit Sub
-                            Else
-                                strData = u8UART.GetString(bReadData).Trim
-                                If strData = "ERROR" Then
-                                    MsgBox("Error while attempting to connect to the access point" & vbNewLine & "Check that password is correct", MsgBoxStyle.Exclamation, "Select Access Point")
-                                    Exit Sub
-                                End If
-                            End If
-                            ' -1 means no usable status this round. The reply is parsed as hex, so
-                            ' "0" gives 0, meaning joined, and "27" gives 39, meaning a failed
-                            ' join. Any other value keeps polling.
-                            intRSSI = -1
-                            strData = "&H" & strData
-                            ' A non-numeric reply, or any reply after tMid, re-enters command mode
-                            ' instead of being used.
-                            If (IsNumeric(strData)) And (Now < tMid) Then
-                                intRSSI = CInt(strData)
-                            Else
-                                'Failed 1st time, reset
-                                RFCommandModeRF(False, WiFiUSB_SN, strReply)
-                                tMid = Now.AddSeconds(60)
-                                Threading.Thread.Sleep(160)
-                                If RFCommandModeRF(True, _WiFiUSB_SN, strReply) Then
-                                    MsgBox("Error entering command mode." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access point")
-                                    Exit Sub
-                                End If
-                                ' The bar colour is swapped on each reset so the user can see the
-                                ' retry.
-                                If pbarConnection.ForeColor = SystemColors.Highlight Then
-                                    pbarConnection.ForeColor = SystemColors.HighlightText
-                                Else
-                                    pbarConnection.ForeColor = SystemColors.Highlight
-                                End If
-                            End If
-                            ' This is elapsed time as a share of the 400 s limit. Example: after
-                            ' 100 s it gives 25.
-                            Percent = CType((Now - tStart).TotalSeconds / (tEnd - tStart).TotalSeconds, Single) * 100
-                            pbarConnection.Value = Percent
-                            pbarConnection.Refresh()
-                            Me.Refresh()
-                        Loop While (intRSSI <> 0) And (intRSSI <> 39) And Not CancelCmd
-                        If intRSSI = 39 Then  'Password must be wrong
-                            MsgBox("SSID was found but failed to join." & vbNewLine & _
-                                "Please check that password is correct", MsgBoxStyle.Exclamation, "Select Access Point")
-                            Exit Sub
-                        End If
-
-                        ' OK is returned only after the status reply reads 0.
-                        Me.DialogResult = Windows.Forms.DialogResult.OK
-                        Me.Close()
-                        Me.Dispose()
-
-                    Else
-                        MsgBox("Failed to set password.", MsgBoxStyle.Exclamation, "Select Access Point")
+                    bSendData = CreateCmdBArray_WiFi("ID" & strSSID)
+                    If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (strData <> "OK") Then
+                        MsgBox("Failed to set SSID." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
                         Exit Sub
                     End If
+
+                    'The the encryption type
+                    bSendData = CreateCmdBArray_WiFi("EE" & intSecurity.ToString)
+                    If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (strData <> "OK") Then
+                        MsgBox("Failed to set encryption." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
+                        Exit Sub
+                    End If
+
+                    bSendData = CreateCmdBArray_WiFi("AC")
+                    If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (strData <> "OK") Then
+                        MsgBox("Failed to active new settings." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
+                        Exit Sub
+                    End If
+
+
+                    ' The join may take up to 400 s. A numeric status is accepted only before
+                    ' tMid. After that, command mode is cycled and tMid moves 60 s ahead. The
+                    ' first window is 80 s.
+                    Dim tEnd As Date = Now.AddSeconds(400)
+                    Dim tMid As Date = Now.AddSeconds(80)
+                    Dim tStart As Date = Now
+                    Dim Percent As Single
+                    pbarConnection.Value = 0
+                    pbarConnection.Visible = True
+                    pbarConnection.Update()
+                    Do
+                        Threading.Thread.Sleep(200)
+                        If Now > tEnd Then
+                            MsgBox("Timeout while attempting to connect to the access point", MsgBoxStyle.Exclamation, "Select Access Point")
+                            Exit Sub
+                        End If
+                        strData = "123456"
+                        ReDim bReadData(100)
+                        bSendData = CreateCmdBArray_WiFi("AI")
+                        If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Then
+                            MsgBox("Error with Association status command." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
+                            Exit Sub
+                        Else
+                            strData = u8UART.GetString(bReadData).Trim
+                            If strData = "ERROR" Then
+                                MsgBox("Error while attempting to connect to the access point" & vbNewLine & "Check that password is correct", MsgBoxStyle.Exclamation, "Select Access Point")
+                                Exit Sub
+                            End If
+                        End If
+                        ' -1 means no usable status this round. The reply is parsed as hex, so
+                        ' "0" gives 0, meaning joined, and "27" gives 39, meaning a failed
+                        ' join. Any other value keeps polling.
+                        intRSSI = -1
+                        strData = "&H" & strData
+                        ' A non-numeric reply, or any reply after tMid, re-enters command mode
+                        ' instead of being used.
+                        If (IsNumeric(strData)) And (Now < tMid) Then
+                            intRSSI = CInt(strData)
+                        Else
+                            'Failed 1st time, reset
+                            RFCommandModeRF(False, WiFiUSB_SN, strReply)
+                            tMid = Now.AddSeconds(60)
+                            Threading.Thread.Sleep(160)
+                            If RFCommandModeRF(True, _WiFiUSB_SN, strReply) Then
+                                MsgBox("Error entering command mode." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access point")
+                                Exit Sub
+                            End If
+                            ' The bar colour is swapped on each reset so the user can see the
+                            ' retry.
+                            If pbarConnection.ForeColor = SystemColors.Highlight Then
+                                pbarConnection.ForeColor = SystemColors.HighlightText
+                            Else
+                                pbarConnection.ForeColor = SystemColors.Highlight
+                            End If
+                        End If
+                        ' This is elapsed time as a share of the 400 s limit. Example: after
+                        ' 100 s it gives 25.
+                        Percent = CType((Now - tStart).TotalSeconds / (tEnd - tStart).TotalSeconds, Single) * 100
+                        pbarConnection.Value = Percent
+                        pbarConnection.Refresh()
+                        Me.Refresh()
+                    Loop While (intRSSI <> 0) And (intRSSI <> 39) And Not CancelCmd
+                    If intRSSI = 39 Then  'Password must be wrong
+                        MsgBox("SSID was found but failed to join." & vbNewLine & _
+                            "Please check that password is correct", MsgBoxStyle.Exclamation, "Select Access Point")
+                        Exit Sub
+                    End If
+
+                    ' OK is returned only after the status reply reads 0.
+                    Me.DialogResult = Windows.Forms.DialogResult.OK
+                    Me.Close()
+                    Me.Dispose()
+
                 Else
-                    MsgBox("Please enter password.", MsgBoxStyle.Exclamation, "Select Access Point")
+                    MsgBox("Failed to set password.", MsgBoxStyle.Exclamation, "Select Access Point")
                     Exit Sub
-
-
                 End If
+            Else
+                MsgBox("Please enter password.", MsgBoxStyle.Exclamation, "Select Access Point")
+                Exit Sub
+
+
             End If
         Catch ex As Exception
             MsgBox("Error selecting access point" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation, "Select access point exception")

@@ -79,7 +79,7 @@ Public Class EditorTests
     End Sub
 
     <Fact>
-    Public Sub DefaultsOfTheBaseStationRadioAreEditedAndSaved()
+    Public Sub DefaultsOfTheBaseStationRadioAreShownOnceEditedAndSaved()
         TheProgram.WriteTable(WiFi_XML.edlBSRadioDefault_filePath, TheProgram.DefaultColumns, "Hop channel~3~HP~", "Network~3332~ID~", "Power~4~PL~")
         ShowHiddenTabs()
         Dim grid = Form.dgvDefaults
@@ -87,6 +87,7 @@ Public Class EditorTests
                            Form.TabControl1.SelectedTab = Form.TabPageDefaults
                            Form.cboSelectDefault.SelectedItem = "Base Station"
                            Form.optBSRadioDefault.Checked = True
+                           Assert.Equal({"Description", "Default", "Command", "Hardware Version"}, grid.Columns.Cast(Of DataGridViewColumn)().Select(Function(c) c.HeaderText))
                            grid.Rows(0).Cells(1).Value = "5"
                            Move(grid, 2, Form.cmdTop_Defaults)
                            grid.CurrentCell = grid.Rows(2).Cells(0)

@@ -15,7 +15,7 @@ Public Class WiFiJoinTests
                    <AccessPoint SSID="plant-floor" Channel="06" Security="02" Signal="2A" Key="s3cret" ScanType="01" Address="10.20.0.31"/>
                    <AccessPoint SSID="office" Channel="11" Security="01" Signal="40" Key="0ffice" ScanType="01"/>
                    <AccessPoint SSID="plant-floor" Channel="01" Security="02" Signal="50" Key="s3cret" ScanType="01"/>
-                   <AccessPoint SSID="guest" Channel="01" Security="00" Signal="55" ScanType="01"/>
+                   <AccessPoint SSID="guest" Channel="01" Security="00" Signal="55" ScanType="01" Address="10.20.0.40"/>
                </Device>
     End Function
 
@@ -75,6 +75,15 @@ Public Class WiFiJoinTests
         Assert.Equal("2", TheProgram.Param("WF1", "EE"))
         Assert.Equal("0", TheProgram.Param("WF1", "AI"))
         Assert.Equal("plant-floor", Form.dgvUserSettings.Rows(0).Cells(1).Value)
+    End Sub
+
+    <Fact>
+    Public Sub JoinsAnOpenAccessPointWithoutAKey()
+        ScanAndJoin("23", {"guest", "never asked"}, {})
+        Assert.Empty(TheProgram.Messages)
+        Assert.Equal("guest", TheProgram.Param("WF1", "ID"))
+        Assert.Equal("10.20.0.40", TheProgram.Param("WF1", "MY"))
+        Assert.Null(TheProgram.Param("WF1", "PK"))
     End Sub
 
     <Fact>
