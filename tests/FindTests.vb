@@ -109,8 +109,8 @@ Public Class FindTests
         Dim noBrowser = Assert.IsType(Of ComponentModel.Win32Exception)(Assert.Single(TheProgram.Failures))
         Assert.Contains("Process.Start", noBrowser.StackTrace)
         Assert.Contains("listv_Click", noBrowser.StackTrace)
-        ' The exception left the mouse captured by Mono's item area of the list, as no program goes
-        ' on here to release it.
+        ' The exception left Mono's item area of the list holding the mouse; it lets go, so that
+        ' later clicks reach their controls.
         TheProgram.Run(Sub() CType(GetType(ListView).GetField("item_control", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form.listv), Control).Capture = False)
     End Sub
 
