@@ -61,7 +61,7 @@ Public Class GetSubnetList
             For ipn = 0 To ((2 ^ n) - 1)
                 rta = 0
                 'step 205
-                For b = 0 To UBound(it)
+                For b = 0 To n - 1
                     If ((ipn And (2 ^ b)) <> 0) Then
                         rta = rta Or (2 ^ it(b))
                     End If
@@ -85,6 +85,7 @@ Public Class GetSubnetList
                 ipp = ipp And p
             Catch ex As Exception
                 MsgBox("Error generating root net address")
+                Exit Function
             End Try
             'Data listing implentation
             vip = New Collection

@@ -39,8 +39,9 @@ Public Class ProgressCell
             Dim retImg As New Bitmap(cell.Size.Width, cell.Size.Height)
             Using g As Graphics = Graphics.FromImage(retImg)
                 Dim v As Integer
-                ' When RowIndex is below zero, the blank bitmap is returned without a bar.
-                If Me.RowIndex >= 0 Then
+                ' When RowIndex is below zero or the cell is empty, the blank bitmap is returned
+                ' without a bar.
+                If Me.RowIndex >= 0 AndAlso Convert.ToString(Me.Value) <> "" Then
                     v = CInt("&H" & Me.Value.ToString)
                     progressVal = 0
                     Dim rssiString As String
@@ -62,6 +63,8 @@ Public Class ProgressCell
                     format.Alignment = StringAlignment.Center
                     Dim rect As New RectangleF(0, 0, retImg.Width, retImg.Height)
                     g.DrawString(rssiString, f, Brushes.Gray, rect, format)
+                    f.Dispose()
+                    format.Dispose()
 
                 End If
             End Using

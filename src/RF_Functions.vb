@@ -137,7 +137,7 @@ Module RF_Functions
             Thread.Sleep(500)
 
             ' Send +++ to enter command mode
-            If Not ft.SendCmdGetResult(SerialNum_USB, sendStrb, 20, packread, True, False) Then
+            If Not ft.SendCmdGetResult(SerialNum_USB, sendStrb, 20, packread, errDesc, False) Then
                 ' Now that the RF module is in command mode, see respond with ?????
 
                 ' Create a UTF8Encoding.
@@ -205,6 +205,8 @@ Module RF_Functions
                 ' Send AT command to exit command mode
                 If ft.SendCmdGetResult(SerialNum_USB, cmdStr, 3, packread, errDesc, False) Then
                     errDesc = "Error sending command to put edlNet in serial mode." & vbNewLine & errDesc
+                Else
+                    bRFCommandMode = False
                 End If
                 ' Create a UTF8Encoding.
                 Dim ByteConverter As UTF8Encoding = New UTF8Encoding()

@@ -62,6 +62,7 @@ Module WiFi_XML
         Catch ex As Exception
             ' Failure while writing shows a message box and returns False.
             MsgBox("Cannot create new table.")
+            x.Close()
             Return False
         End Try
         Return True

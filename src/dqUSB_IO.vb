@@ -128,9 +128,10 @@ Public Class dqUSB_IO
             Dim NumRxBytes As UInteger = 0
             Dim LastNumRxBytes As UInteger
             Dim StartTime As Date
-            ' One-second deadline, polled in a tight loop.
+            ' One-second deadline, polled every 20 ms so that a reply still arriving shows a growing count.
             StartTime = Now.AddSeconds(1)
             Do
+                System.Threading.Thread.Sleep(20)
                 LastNumRxBytes = NumRxBytes
                 FT_Status = ftdi.GetRxBytesAvailable(NumRxBytes)
                 If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
@@ -256,6 +257,7 @@ Public Class dqUSB_IO
             FT_Status = ftdi.GetPinStates(lclRelayStates)
             If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                 ErrDesc = "Failed to read USB device, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                ftdi.Close()
             Else
                 FT_Status = ftdi.Close()
                 If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
@@ -291,6 +293,7 @@ Public Class dqUSB_IO
         FT_Status = ftdi.Write(strCmd, 1, bytesWritten)  'if string contains 1 character, one byte is sent to base station
         If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
             ErrDesc = "Failed to write to USB device, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+            ftdi.Close()
             Exit Function
         End If
 
@@ -312,6 +315,7 @@ Public Class dqUSB_IO
             FT_Status = ftdi.GetPinStates(lclStates)
             If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                 ErrDesc = "Failed to read USB device, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                ftdi.Close()
             Else
                 FT_Status = ftdi.Close()
                 If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
@@ -355,46 +359,55 @@ Public Class dqUSB_IO
             FT_Status = ftdi.ResetDevice()
             If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                 ErrDesc = "Failed to Reset device, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                ftdi.Close()
             Else
                 ' Purging after the reset discards anything queued in either direction before it.
                 FT_Status = ftdi.Purge(FTDI.FT_PURGE.FT_PURGE_RX Or FTDI.FT_PURGE.FT_PURGE_TX)
                 If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                     ErrDesc = "Failed to Purge device, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                    ftdi.Close()
                 Else
                     ' Set the baud rate
                     FT_Status = ftdi.SetBaudRate(9600)
                     If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                         ErrDesc = "Failed to Set Baud rate, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                        ftdi.Close()
                     Else
                         ' Set the data characteristics
                         FT_Status = ftdi.SetDataCharacteristics(FTDI.FT_DATA_BITS.FT_DATA_BITS_8, FTDI.FT_STOP_BITS.FT_STOP_BITS_1, FTDI.FT_PARITY.FT_PARITY_NONE)
                         If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                             ErrDesc = "Failed to Set Data Characteristics, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                            ftdi.Close()
                         Else
                             'Set Flow control
                             FT_Status = ftdi.SetFlowControl(FTDI.FT_FLOW_CONTROL.FT_FLOW_NONE, 0, 0)
                             If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                                 ErrDesc = "Failed to Set Flow Control, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                                ftdi.Close()
                             Else
                                 FT_Status = ftdi.SetRTS(True)
                                 If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                                     ErrDesc = "Failed to Set RTS, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                                    ftdi.Close()
                                 Else
                                     'Turns RXLED off of base station
                                     FT_Status = ftdi.SetDTR(True)
                                     If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                                         ErrDesc = "Failed to Set DTR, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                                        ftdi.Close()
                                     Else
                                         'Sets the read and write timeouts in milliseconds for the FT232R
                                         FT_Status = ftdi.SetTimeouts(ReadTimeOut, WriteTimeOut)    'read time out changed from 500 ms to 100 ms to prevent slamming the MicroDL reader
                                         If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                                             ErrDesc = "Failed to Set DTR, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                                            ftdi.Close()
                                         Else
                                             Dim numBytesNotRead As UInteger
                                             System.Threading.Thread.Sleep(100)
                                             FT_Status = ftdi.GetRxBytesAvailable(numBytesNotRead)
                                             If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                                                 ErrDesc = "Failed to Get number of bytes waiting to be read, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                                                ftdi.Close()
                                             Else
                                                 FT_Status = ftdi.Close()
                                                 If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
@@ -497,6 +510,7 @@ Public Class dqUSB_IO
             FT_Status = ftdi.SetTimeouts(locReadTimeOut, locWriteTimeOut)
             If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
                 ErrDesc = "Failed to Set DTR, FTStatus= " & CStr(FT_Status) & " :" & FT_Status.ToString()
+                ftdi.Close()
             Else
                 FT_Status = ftdi.Close()
                 If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
@@ -522,6 +536,7 @@ Public Class dqUSB_IO
         FT_Status = ftdi.GetPinStates(Mask)
         If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
             errDesc = "Failed to GetPinStates for CBUS. " & CStr(FT_Status) & " :" & FT_Status.ToString()
+            ftdi.Close()
             Exit Function
         End If
         FT_Status = ftdi.Close()
@@ -546,6 +561,7 @@ Public Class dqUSB_IO
         FT_Status = ftdi.SetBitMode(Mask, lclEnable)
         If (FT_Status <> FTDI.FT_STATUS.FT_OK) Then
             errDesc = "Failed to GetPinStates for CBUS. " & CStr(FT_Status) & " :" & FT_Status.ToString()
+            ftdi.Close()
             Exit Function
         End If
         FT_Status = ftdi.Close()
@@ -581,6 +597,7 @@ Public Class dqUSB_IO
 
         If FT_Status <> FTDI.FT_STATUS.FT_OK Then
             errDesc = "Failed to GetPID. " & CStr(FT_Status) & " :" & FT_Status.ToString()
+            ftdi.Close()
             Exit Function
         End If
 
@@ -612,6 +629,7 @@ Public Class dqUSB_IO
 
         If FT_Status <> FTDI.FT_STATUS.FT_OK Then
             errDesc = "Failed to SetPID. " & CStr(FT_Status) & " :" & FT_Status.ToString()
+            ftdi.Close()
             Exit Function
         End If
 

@@ -368,7 +368,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            'fail silently.
+            MsgBox("Error listing the USB devices." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "USB devices")
 
         Finally
             Me.cmdScan4USBDevices.Enabled = True
@@ -465,9 +465,10 @@ Public Class frmMain
             ' from the newly selected file instead of merging into the old one.
             dsUserSetting.Reset()
 
-            Dim reader As XmlReader = System.Xml.XmlReader.Create(SelectedUserSettingPathNFile, New XmlReaderSettings())
-            dsUserSetting.ReadXml(reader)
-            reader.Close()
+            Using reader As XmlReader = System.Xml.XmlReader.Create(SelectedUserSettingPathNFile, New XmlReaderSettings())
+                dsUserSetting.ReadXml(reader)
+                reader.Close()
+            End Using
 
             ' Only the first table of the file is used.
             Me.dgvUserSettings.DataSource = dsUserSetting.Tables(0)
@@ -661,7 +662,7 @@ Public Class frmMain
                 'Take module out of command mode to confirm that upon next read the IP is different. 
                 RFCommandModeRF(False, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, ErrDescription)
                 strAT_ID = ts.GetString(ByteResults).Trim
-            Loop Until strAT_ID <> "0.0.0.0" Or Now > Timeout
+            Loop Until (strAT_ID <> "0.0.0.0" And System.Net.IPAddress.TryParse(strAT_ID, Nothing)) Or Now > Timeout
             frmStatus.Close()
             ' The loop ends on either condition, so both are tested again. Settings are activated
             ' only when an address arrived before the deadline.
@@ -680,7 +681,9 @@ Public Class frmMain
 
             Cursor.Current = Cursors.Default
         Catch ex As Exception
-            ''errors fail silently
+            frmStatus.Close()
+            Cursor.Current = Cursors.Default
+            MsgBox("Error joining the access point." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Scan WiFi")
         Finally
             EnableControlsUserSettings(True)
         End Try
@@ -737,6 +740,7 @@ Public Class frmMain
             'Determine logger type and put respective setting in command mode
             If RFCommandMode(True, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, errDescription, Me.optRadio.Checked) Then
                 MsgBox("Failed to enter command mode." & vbCrLf & errDescription, MsgBoxStyle.Exclamation, "Write out settings")
+                Exit Sub
             End If
 
             'Loop through settings in Files opened earlier to begin writing to Maxstream module
@@ -1075,10 +1079,11 @@ Public Class frmMain
                     MsgBox("Undefined USB type", MsgBoxStyle.Exclamation, "Write out default settings")
             End Select
             ds.Clear()
-            Dim reader As XmlReader = System.Xml.XmlReader.Create(defaultSettingsPath, New XmlReaderSettings()) 'Handle to the xml file (we could create a array of readers to each of the XML files here)
+            Using reader As XmlReader = System.Xml.XmlReader.Create(defaultSettingsPath, New XmlReaderSettings()) 'Handle to the xml file (we could create a array of readers to each of the XML files here)
 
-            ds.ReadXml(reader)
-            reader.Close()
+                ds.ReadXml(reader)
+                reader.Close()
+            End Using
             'Enter and stay in command mode 
             If RFCommandMode(True, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, xtend_response, Me.optRadio.Checked) Then
                 ' On this failure nothing has been sent, and the Finally still leaves command
@@ -1434,6 +1439,7 @@ Public Class frmMain
         Dim strCommand As String
         If RFCommandMode(True, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, ErrDescription, Me.optRadio.Checked) Then
             MsgBox("Failed to enter command mode." & vbCrLf & ErrDescription, MsgBoxStyle.Exclamation, "ResetUnit")
+            Exit Function
         End If
 
         'build Command to send. 
@@ -1446,6 +1452,7 @@ Public Class frmMain
         If ft.SendCmdGetResult(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, SendCmd, 100, RcvBuffer, ErrDescription, False) Then
             'error sending command.
             MsgBox("Error sending reset edlNet command." & vbCrLf & ErrDescription, MsgBoxStyle.Exclamation, "Reset edlNet")
+            Call ft.SetTimeOut(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, 100, 100, ErrDescription)
         Else
             'success sending command 
             Call ft.SetTimeOut(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, 100, 100, ErrDescription)
@@ -2001,7 +2008,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-            'fail silently.
+            MsgBox("Error listing the USB devices." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "USB devices")
 
         Finally
             Me.cmdScan4USB2Convert.Enabled = True

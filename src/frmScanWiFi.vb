@@ -250,7 +250,7 @@ Public Class frmScanWiFi
             Me.Refresh()
             cmdScan_Click(sender, e)
             ' With no rows there are no columns to measure, so the baseline is left unset.
-            If IsNothing(dgvWiFiScan.CurrentRow) Then Exit Sub
+            If IsNothing(dgvWiFiScan.CurrentRow) Then Exit Try
             dgvWiFiScan.Columns(0).Width = 160
             InitdvgSize = dgvWiFiScan.Size
             InitdvgColumn(0) = dgvWiFiScan.Columns(0).Width
@@ -263,8 +263,8 @@ Public Class frmScanWiFi
             End If
             MsgBox("Error in frmScanWiFi_Load. Error=" & vbNewLine & ex.Message.ToString & strEx)
         End Try
-        ' Cleared only at the end of Load. Resize events raised before the baseline widths exist
-        ' are ignored.
+        ' Cleared at the end of Load, with or without rows. Resize events raised before then are
+        ' ignored.
         FormLoading = False
     End Sub
 
@@ -325,20 +325,20 @@ Public Class frmScanWiFi
                     Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
                     bSendData = CreateCmdBArray_WiFi("ID" & strSSID)
-                    If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (strData <> "OK") Then
+                    If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (u8UART.GetString(bReadData).Trim <> "OK") Then
                         MsgBox("Failed to set SSID." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
                         Exit Sub
                     End If
 
                     'The the encryption type
                     bSendData = CreateCmdBArray_WiFi("EE" & intSecurity.ToString)
-                    If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (strData <> "OK") Then
+                    If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (u8UART.GetString(bReadData).Trim <> "OK") Then
                         MsgBox("Failed to set encryption." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
                         Exit Sub
                     End If
 
                     bSendData = CreateCmdBArray_WiFi("AC")
-                    If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (strData <> "OK") Then
+                    If ft.SendCmdGetResult(_WiFiUSB_SN, bSendData, 3, bReadData, strReply, False) Or (u8UART.GetString(bReadData).Trim <> "OK") Then
                         MsgBox("Failed to active new settings." & vbNewLine & strReply, MsgBoxStyle.Exclamation, "Select Access Point")
                         Exit Sub
                     End If
@@ -447,7 +447,7 @@ Public Class frmScanWiFi
     ''' <summary>
     ''' Returns True after a failed transfer, having already shown a message and left command mode.
     ''' On success it returns False, with the untrimmed reply in strText. If an exception is raised,
-    ''' a message is shown, False is returned and strText is unchanged.
+    ''' a message is shown, True is returned and strText is unchanged.
     ''' </summary>
     Public Function Scan4AccessPoints(ByRef strText As String) As Boolean
         Dim cmdScan() As Byte
@@ -471,6 +471,7 @@ Public Class frmScanWiFi
             Return False
         Catch ex As Exception
             MsgBox("Error Scan4AccessPointsError= " & ex.Message)
+            Return True
         End Try
     End Function
     ''' <summary>

@@ -26,7 +26,7 @@ Public Class mainui
 
         On Error GoTo L0
         bcol = gsl.GetIPListInCollection(subnet, subnetMask)
-        If bcol Is Nothing Then Exit Sub
+        If bcol Is Nothing Then GoTo L0
 
         Dim cnt As Integer = 0
         Control.CheckForIllegalCrossThreadCalls = False
@@ -112,8 +112,8 @@ L0:
         listv.Columns(1).Width = -2
     End Sub
 
-    ' Reached after the list is filled and on any error trapped by On Error, so the button and
-    ' cursor are restored in both cases.
+    ' Reached after the list is filled, when no address list could be made and on any error
+    ' trapped by On Error, so the button and cursor are restored in each case.
     Private Sub Terminate()
         sbar.Panels(0).Text = "Terminated"
         cmdFind.Enabled = True

@@ -31,18 +31,24 @@ Public Class FindTests
         Return Form.listv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & " " & i.SubItems(1).Text).ToArray()
     End Function
 
-    Private Shared Sub Discover(ByVal onlyUnits As Boolean)
+    ''' <summary>
+    ''' Runs discovery on the test hosts' subnet with the mask given and waits for its end, answering
+    ''' the message boxes that the search opens.
+    ''' </summary>
+    Private Shared Sub Discover(ByVal onlyUnits As Boolean, Optional ByVal mask As String = "255.255.255.0")
         TheProgram.Run(Sub()
                            Form.TabControl1.SelectedIndex = 0
                            Form.TabControl1.SelectedIndex = 1
                            Form.cboAddress.SelectedIndex = Form.cboAddress.Items.Cast(Of Object)().ToList().FindIndex(Function(a) a.ToString() = "10.213.77.1")
+                           Form.txtMask.Text = mask
                            Form.chkOnlyMP.Checked = onlyUnits
                            Form.discovermac.PerformClick()
+                           Dim deadline As Date = Now.AddSeconds(120)
+                           Do Until Form.discovermac.Enabled OrElse Now > deadline
+                               Application.DoEvents()
+                               Threading.Thread.Sleep(50)
+                           Loop
                        End Sub)
-        Dim deadline As Date = Now.AddSeconds(120)
-        Do Until CBool(Form.Invoke(Function() Form.discovermac.Enabled)) OrElse Now > deadline
-            Threading.Thread.Sleep(200)
-        Loop
     End Sub
 
     ''' <summary>
@@ -91,6 +97,11 @@ Public Class FindTests
 
         Discover(False)
         Assert.Equal({"10.213.77.2 00:50:c2:ac:61:01", "10.213.77.3 02:00:00:00:00:03", "10.213.77.1 0a:00:00:00:00:01"}, Rows())
+
+        Discover(False, "255.255.255")
+        Assert.Equal({"Error generating list of address to search."}, TheProgram.Messages)
+        Assert.True(Form.discovermac.Enabled)
+        Assert.Equal("Terminated", Form.SBar.Panels(0).Text)
     End Sub
 
     <Fact>
