@@ -49,7 +49,7 @@ Module RF_Functions
             NotInCmdMode = False              ' Set command mode flag
 
             ' Set USB Timeout
-            If ft.SetTimeOut(SerialNum_USB, 4000, 4000, errDesc) Then
+            If ft.SetTimeOut(SerialNum_USB, dqUSB_IO.CommandModeTimeOut, dqUSB_IO.CommandModeTimeOut, errDesc) Then
                 errDesc = "Error setting Timeout, RFCommandModeRF." & vbNewLine & errDesc
                 Return True
             End If
@@ -82,7 +82,7 @@ Module RF_Functions
             Thread.Sleep(500)
 
             '*************** Change USB port TimeOut to 100 mSecs *************'
-            ft.SetTimeOut(SerialNum_USB, 100, 100, errDesc)
+            ft.SetTimeOut(SerialNum_USB, dqUSB_IO.ReadTimeOut, dqUSB_IO.WriteTimeOut, errDesc)
 
         Else ' turn AT mode off 
 
@@ -130,7 +130,7 @@ Module RF_Functions
             NotInCmdMode = False              ' Set command mode flag
 
             ' Set USB Timeout
-            If ft.SetTimeOut(SerialNum_USB, 4000, 4000, errDesc) Then
+            If ft.SetTimeOut(SerialNum_USB, dqUSB_IO.CommandModeTimeOut, dqUSB_IO.CommandModeTimeOut, errDesc) Then
                 errDesc = "Failed to set USB timeout." & vbNewLine & errDesc
             End If
 
@@ -190,7 +190,7 @@ Module RF_Functions
             Thread.Sleep(500)
 
             '*************** Change USB port TimeOut to 100 mSecs *************'
-            ft.SetTimeOut(SerialNum_USB, 100, 100, errDesc)
+            ft.SetTimeOut(SerialNum_USB, dqUSB_IO.ReadTimeOut, dqUSB_IO.WriteTimeOut, errDesc)
             ' An extra 800 ms wait follows the switch to 100 ms timeouts, before control returns.
             Thread.Sleep(800)
 

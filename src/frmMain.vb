@@ -327,20 +327,20 @@ Public Class frmMain
             Me.cboDeviceSelectUserSet.Items.Clear()
             Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj("Please Make Selection", "0", 0, USB_Obj.LgrTypes.none, False))
 
-            ' PIDs 57516, 57517 and 57514 give the type directly. For 24597 the type comes from
-            ' the USB description text, and a device with that PID and any other description is
-            ' not listed.
+            ' The WiFi, edlNet and Base Station PIDs give the type directly. For Default_PID the type
+            ' comes from the USB description text, and a device with that PID and any other
+            ' description is not listed.
             For i = 0 To UBound(ft.PIDs)
                 'Checking if PID is present and if so what type.
                 'Also getting SN for later use.
                 Select Case ft.PIDs(i)
-                    Case Is = 57516 'edlWiFi
+                    Case Is = USB_Obj.WiFi_PID
                         Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.WiFi, False))
-                    Case Is = 57517 'edlnet and edlnet
+                    Case Is = USB_Obj.edlNet_PID
                         Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.edlNet, False))
-                    Case Is = 57514 'MP Base Station
+                    Case Is = USB_Obj.BaseStation_PID
                         Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.BaseStation, False))
-                    Case Is = 24597 '00
+                    Case Is = USB_Obj.Default_PID
                         Select Case ft.Descriptions(i)
                             Case Is = "Marathon edlWiFi"
                                 Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.WiFi, False))
@@ -1448,14 +1448,14 @@ Public Class frmMain
         SendCmd = ts.GetBytes(strCommand)
         ReDim RcvBuffer(100) 'clear out buffer
         'Send Command 
-        Call ft.SetTimeOut(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, 4000, 4000, ErrDescription)
+        Call ft.SetTimeOut(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, dqUSB_IO.CommandModeTimeOut, dqUSB_IO.CommandModeTimeOut, ErrDescription)
         If ft.SendCmdGetResult(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, SendCmd, 100, RcvBuffer, ErrDescription, False) Then
             'error sending command.
             MsgBox("Error sending reset edlNet command." & vbCrLf & ErrDescription, MsgBoxStyle.Exclamation, "Reset edlNet")
-            Call ft.SetTimeOut(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, 100, 100, ErrDescription)
+            Call ft.SetTimeOut(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, dqUSB_IO.ReadTimeOut, dqUSB_IO.WriteTimeOut, ErrDescription)
         Else
             'success sending command 
-            Call ft.SetTimeOut(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, 100, 100, ErrDescription)
+            Call ft.SetTimeOut(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, dqUSB_IO.ReadTimeOut, dqUSB_IO.WriteTimeOut, ErrDescription)
             ts = New UTF8Encoding
             Dim StrCommandResult As String = ts.GetString(RcvBuffer).Trim
             If InStr(StrCommandResult, "I/ERROR") Then
@@ -1931,9 +1931,9 @@ Public Class frmMain
         End Try
     End Sub
     ''' <summary>
-    ''' Works like cmdScan4WiFi_Click but also lists MicroDL and Data Cable devices. It accepts PID
-    ''' 24577 as well as 24597 for matching by description. cmdUpdatePID stays disabled until a
-    ''' device is chosen.
+    ''' Works like cmdScan4WiFi_Click but also lists MicroDL and Data Cable devices. It accepts
+    ''' Default_PID01 as well as Default_PID for matching by description. cmdUpdatePID stays
+    ''' disabled until a device is chosen.
     ''' </summary>
     Private Sub cmdScan4USB2Convert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdScan4USB2Convert.Click
         'scan USBs for options
@@ -1969,17 +1969,17 @@ Public Class frmMain
                 'Checking if PID is present and if so what type.
                 'Also getting SN for later use.
                 Select Case ft.PIDs(i)
-                    Case Is = 57516 'edlWiFi
+                    Case Is = USB_Obj.WiFi_PID
                         Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.WiFi, True))
-                    Case Is = 57517 'edlnet and edlnet
+                    Case Is = USB_Obj.edlNet_PID
                         Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.edlNet, True))
-                    Case Is = 57514 'MP Base Station
+                    Case Is = USB_Obj.BaseStation_PID
                         Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.BaseStation, True))
-                    Case Is = 57512 'microDL
+                    Case Is = USB_Obj.MicroDL_PID
                         Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.MicroDL, True))
-                    Case Is = 57515 'Data Cable
+                    Case Is = USB_Obj.DataCable_PID
                         Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.DataCable, True))
-                    Case Is = 24597, 24577 '00 or 01
+                    Case Is = USB_Obj.Default_PID, USB_Obj.Default_PID01
                         Select Case ft.Descriptions(i)
                             Case Is = "Marathon edlWiFi"
                                 Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.WiFi, True))
@@ -2017,18 +2017,18 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' A device at 57512 is given 24577 and every other device 24597, and the new ProductID is
-    ''' written with SetPID. When SetPID returns False the user is told to re-plug. The list is then
+    ''' A MicroDL is given Default_PID01 and every other device Default_PID, and the new ProductID
+    ''' is written with SetPID. When SetPID returns False the user is told to re-plug. The list is then
     ''' cleared, so Refresh is needed before the next conversion.
     ''' </summary>
     Private Sub cmdUpdatePID_Click_2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUpdatePID.Click
         ft.ObjEE_Struct.SerialNumber = ""
         ft.ObjEE_StructX.SerialNumber = ""
         Call ft.GetPID(CType(Me.cboDeviceSelectConvert.SelectedItem, USB_Obj).SN, ft.ObjEE_Struct, ft.ObjEE_StructX)
-        If ft.ObjEE_Struct.ProductID = 57512 Or ft.ObjEE_StructX.ProductID = 57512 Then
-            ft.ObjEE_Struct.ProductID = 24577
+        If ft.ObjEE_Struct.ProductID = USB_Obj.MicroDL_PID Or ft.ObjEE_StructX.ProductID = USB_Obj.MicroDL_PID Then
+            ft.ObjEE_Struct.ProductID = USB_Obj.Default_PID01
         Else
-            ft.ObjEE_Struct.ProductID = 24597
+            ft.ObjEE_Struct.ProductID = USB_Obj.Default_PID
         End If
         ft.ObjEE_StructX.ProductID = ft.ObjEE_Struct.ProductID
 

@@ -1,6 +1,6 @@
 Imports System.Threading
 Imports System.Text
-Imports dqFTD2XX_NET
+Imports FTD2XX_NET
 Imports System.Management
 
 ''' <summary>

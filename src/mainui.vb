@@ -82,8 +82,8 @@ L0:
         Next
 
         listv.Columns(0).Width = listv.Width / 2
-        ' A width of -2 makes the last column fill the remaining width.
-        listv.Columns(1).Width = -2
+        ' The header autosize width makes the last column fill the remaining width.
+        listv.Columns(1).Width = BL.ListViewMsg.LVSCW_AUTOSIZE_USEHEADER
 
         sbar.Panels(0).Text = "Scanning for MAC..."
     End Sub
@@ -109,7 +109,7 @@ L0:
 
 
         listv.Columns(0).Width = listv.Width / 2
-        listv.Columns(1).Width = -2
+        listv.Columns(1).Width = BL.ListViewMsg.LVSCW_AUTOSIZE_USEHEADER
     End Sub
 
     ' Reached after the list is filled, when no address list could be made and on any error
