@@ -174,7 +174,7 @@ Public Class frmMain
     ''' the table that is written. The button is shown only after a selection has set
     ''' SelectedDefaultPathNFile.
     ''' </summary>
-    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDefaultsSave.Click
+    Private Sub cmdDefaultsSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDefaultsSave.Click
         Dim dt As New DataTable
         Me.dgvDefaults.EndEdit()
         dt = DirectCast(Me.dgvDefaults.DataSource, DataTable)
@@ -192,7 +192,7 @@ Public Class frmMain
     ''' The new-row placeholder cannot be removed, so it is skipped. Delete is disabled once only
     ''' the placeholder is left (RowCount 1).
     ''' </summary>
-    Private Sub cmdDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDefaultsDelete.Click
+    Private Sub cmdDefaultsDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDefaultsDelete.Click
         Try
             If IsNothing(Me.dgvDefaults.CurrentRow) OrElse Me.dgvDefaults.CurrentRow.IsNewRow Then
                 'do nothing 
@@ -298,7 +298,7 @@ Public Class frmMain
     ''' the end only Refresh and the device list are re-enabled; the other buttons wait for a device
     ''' selection.
     ''' </summary>
-    Private Sub cmdScan4WiFi_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdScan4USBDevices.Click
+    Private Sub cmdScan4USBDevices_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdScan4USBDevices.Click
         Dim Usb_Count As Integer
         Try
             Dim strUSB_SN, strLoggerDesc, ErrDescription As String
@@ -519,7 +519,7 @@ Public Class frmMain
             Cursor.Current = Cursors.Default
         End Try
     End Sub
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' This sub is used to close the resource files and to clean up the data that the object maintains in memory - at end of program.
         ' GC will happen anyway but at this point it is easier to kill these resources here.
         Me.dgvDefaults.Dispose()
@@ -710,7 +710,7 @@ Public Class frmMain
                     Else
                         Me.lblNoNetwork.Visible = False
                         Me.discovermac.Enabled = True
-                        ' This raises cboAccounts_SelectedIndexChanged, which fills the mask and
+                        ' This raises cboAddress_SelectedIndexChanged, which fills the mask and
                         ' MAC.
                         Me.cboAddress.SelectedIndex = 0
                     End If
@@ -718,7 +718,7 @@ Public Class frmMain
                 End If
             Case 2 'usb tab for CT units
                 'Scan for USB devices and load combobox_UserSettings.
-                Me.cmdScan4WiFi_Click(sender, e)
+                Me.cmdScan4USBDevices_Click(sender, e)
             Case 3 'usb tab for Net module
                 Me.cmdScan4USB2Convert_Click(sender, e)
         End Select
@@ -990,7 +990,7 @@ Public Class frmMain
 
     End Function
 
-    Private Sub dgvUserSettings_EditingControlShowing1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgvUserSettings.EditingControlShowing
+    Private Sub dgvUserSettings_EditingControlShowing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgvUserSettings.EditingControlShowing
         Dim row As String
         Try
             row = Me.dgvUserSettings.CurrentRow.Index.ToString
@@ -1365,19 +1365,19 @@ Public Class frmMain
             End If
         End If
     End Sub
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTop_Settings.Click
+    Private Sub cmdTop_Settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTop_Settings.Click
         swapRows(mode.top, Me.dgvSettingsFields)
     End Sub
 
-    Private Sub Button2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUp_Settings.Click
+    Private Sub cmdUp_Settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUp_Settings.Click
         swapRows(mode.up, Me.dgvSettingsFields)
     End Sub
 
-    Private Sub Button3_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDown_Settings.Click
+    Private Sub cmdDown_Settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDown_Settings.Click
         swapRows(mode.down, Me.dgvSettingsFields)
     End Sub
 
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBottom_Settings.Click
+    Private Sub cmdBottom_Settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBottom_Settings.Click
         swapRows(mode.bottom, Me.dgvSettingsFields)
     End Sub
 
@@ -1601,7 +1601,7 @@ Public Class frmMain
     ''' Fires from SelectedIndex = 0 in TabControl1_SelectedIndexChanged and on a user choice. The
     ''' MAC is looked up from the address text.
     ''' </summary>
-    Private Sub cboAccounts_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboAddress.SelectedIndexChanged
+    Private Sub cboAddress_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboAddress.SelectedIndexChanged
         Dim info As AddrInfo = CType(cboAddress.SelectedItem, AddrInfo)
         Dim macAddrss As GetMac
         txtMask.Text = info.Mask
@@ -1931,9 +1931,9 @@ Public Class frmMain
         End Try
     End Sub
     ''' <summary>
-    ''' Works like cmdScan4WiFi_Click but also lists MicroDL and Data Cable devices. It accepts
-    ''' Default_PID01 as well as Default_PID for matching by description. cmdUpdatePID stays
-    ''' disabled until a device is chosen.
+    ''' Works like cmdScan4USBDevices_Click but also lists MicroDL and Data Cable devices. It
+    ''' accepts Default_PID01 as well as Default_PID for matching by description. cmdUpdatePID
+    ''' stays disabled until a device is chosen.
     ''' </summary>
     Private Sub cmdScan4USB2Convert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdScan4USB2Convert.Click
         'scan USBs for options
@@ -2021,7 +2021,7 @@ Public Class frmMain
     ''' is written with SetPID. When SetPID returns False the user is told to re-plug. The list is then
     ''' cleared, so Refresh is needed before the next conversion.
     ''' </summary>
-    Private Sub cmdUpdatePID_Click_2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUpdatePID.Click
+    Private Sub cmdUpdatePID_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUpdatePID.Click
         ft.ObjEE_Struct.SerialNumber = ""
         ft.ObjEE_StructX.SerialNumber = ""
         Call ft.GetPID(CType(Me.cboDeviceSelectConvert.SelectedItem, USB_Obj).SN, ft.ObjEE_Struct, ft.ObjEE_StructX)

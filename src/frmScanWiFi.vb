@@ -9,8 +9,8 @@ Imports System.Management
 ''' </summary>
 Public Class frmScanWiFi
     Dim _WiFiUSB_SN As String
-    Dim InitdvgSize As System.Drawing.Size
-    Dim InitdvgColumn(2) As Integer
+    Dim InitDgvSize As System.Drawing.Size
+    Dim InitDgvColumn(2) As Integer
     Dim FormLoading As Boolean = True
     Dim CancelCmd As Boolean = False
 
@@ -156,10 +156,10 @@ Public Class frmScanWiFi
                     ' These widths are the baseline that the Resize handler scales from.
                     Try
                         dgvWiFiScan.Columns(0).Width = 160
-                        InitdvgSize = dgvWiFiScan.Size
-                        InitdvgColumn(0) = dgvWiFiScan.Columns(0).Width
-                        InitdvgColumn(1) = dgvWiFiScan.Columns(1).Width
-                        InitdvgColumn(2) = dgvWiFiScan.Columns(2).Width
+                        InitDgvSize = dgvWiFiScan.Size
+                        InitDgvColumn(0) = dgvWiFiScan.Columns(0).Width
+                        InitDgvColumn(1) = dgvWiFiScan.Columns(1).Width
+                        InitDgvColumn(2) = dgvWiFiScan.Columns(2).Width
                     Catch ex As Exception
 
                     End Try
@@ -252,10 +252,10 @@ Public Class frmScanWiFi
             ' With no rows there are no columns to measure, so the baseline is left unset.
             If IsNothing(dgvWiFiScan.CurrentRow) Then Exit Try
             dgvWiFiScan.Columns(0).Width = 160
-            InitdvgSize = dgvWiFiScan.Size
-            InitdvgColumn(0) = dgvWiFiScan.Columns(0).Width
-            InitdvgColumn(1) = dgvWiFiScan.Columns(1).Width
-            InitdvgColumn(2) = dgvWiFiScan.Columns(2).Width
+            InitDgvSize = dgvWiFiScan.Size
+            InitDgvColumn(0) = dgvWiFiScan.Columns(0).Width
+            InitDgvColumn(1) = dgvWiFiScan.Columns(1).Width
+            InitDgvColumn(2) = dgvWiFiScan.Columns(2).Width
         Catch ex As Exception
             Dim strEx As String = ""
             If Not IsNothing(ex.InnerException) Then
@@ -482,12 +482,12 @@ Public Class frmScanWiFi
         Dim dChange As Single
         Try
             If FormLoading Then Exit Sub
-            dChange = CType(dgvWiFiScan.Size.Width / InitdvgSize.Width, Single)
+            dChange = CType(dgvWiFiScan.Size.Width / InitDgvSize.Width, Single)
 
-            dgvWiFiScan.Columns(0).Width = (InitdvgColumn(0) * dChange)
+            dgvWiFiScan.Columns(0).Width = (InitDgvColumn(0) * dChange)
 
-            dgvWiFiScan.Columns(1).Width = (InitdvgColumn(1) * dChange)
-            dgvWiFiScan.Columns(2).Width = (InitdvgColumn(2) * dChange)
+            dgvWiFiScan.Columns(1).Width = (InitDgvColumn(1) * dChange)
+            dgvWiFiScan.Columns(2).Width = (InitDgvColumn(2) * dChange)
         Catch ex As Exception
             MsgBox("Error frmScanWiFi_ResizeError= " & ex.Message)
         End Try
