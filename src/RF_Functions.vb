@@ -167,9 +167,6 @@ Module RF_Functions
                         bRFCommandMode = True
                     Else
                         ' Now that the RF module is in command mode, see respond with Hex "49 2F 4F 4B 0D 0A" = +OK
-                        ' Create a UTF8Encoding.
-                        Dim ByteConverter1 As UTF8Encoding = New UTF8Encoding()
-
                         ' Convert inpack byte array to string
                         Dim RFResponse1 As String = ByteConverter.GetString(inpack).Trim
 
@@ -208,10 +205,6 @@ Module RF_Functions
                 Else
                     bRFCommandMode = False
                 End If
-                ' Create a UTF8Encoding.
-                Dim ByteConverter As UTF8Encoding = New UTF8Encoding()
-                Dim RFResponse As String = ByteConverter.GetString(packread).Trim
-
             End If
         End If
         Return bRFCommandMode
@@ -273,8 +266,7 @@ Module RF_Functions
     ''' Nothing, gives "?".
     ''' </summary>
     Function SecurityType(ByVal Index As String) As String
-        Dim sType As String = Index
-        Select Case sType
+        Select Case Index
             Case "00"
                 Return "Open"
             Case "01"

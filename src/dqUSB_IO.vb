@@ -94,8 +94,6 @@ Public Class dqUSB_IO
             ' that read reports OK.
             ReDim Preserve ReturnArray(ActualBytesRead - 1)
 
-            Dim encoding = New System.Text.UTF8Encoding
- 
             SendCmdGetResult = False    'Success
         Catch ex As Exception
             MsgBox("Exception in SendCmdGetResult" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "SendCmdGetResult")
@@ -147,8 +145,6 @@ Public Class dqUSB_IO
             End If
             ReDim Preserve ReturnArray(ActualBytesRead - 1)
 
-            Dim encoding = New System.Text.UTF8Encoding
-
             SendCmdGetResultFast = False    'Success
         Catch ex As Exception
             MsgBox("Exception in SendCmdGetResult" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "SendCmdGetResult")
@@ -198,8 +194,6 @@ Public Class dqUSB_IO
             End If
             ReDim Preserve ReturnArray(ActualBytesRead - 1)
 
-            Dim encoding = New System.Text.UTF8Encoding
-
             GetResult = False    'Success
         Catch ex As Exception
             MsgBox("Exception in GetResult" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "GetResult")
@@ -224,8 +218,6 @@ Public Class dqUSB_IO
 
             System.Threading.Thread.Sleep(50)
 
-            Dim StartTime As Date
-            StartTime = Now.AddSeconds(4)
             If WaitLonger4Data Then
                 System.Threading.Thread.Sleep(500)
             Else
@@ -491,7 +483,7 @@ Public Class dqUSB_IO
             Dim lclSNs() As String
             ReDim lclSNs(UBound(USBList))
             For idx As Integer = 0 To UBound(USBList)
-                lclSNs(idx) = CStr(USBList(idx).SerialNumber)
+                lclSNs(idx) = USBList(idx).SerialNumber
             Next
             Return lclSNs
         End Get

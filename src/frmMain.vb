@@ -49,7 +49,7 @@ Public Class frmMain
     ''' cannot be created ends the application.
     ''' </summary>
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim dtProperty, dtDefaults As New DataSet
+        Dim dtProperty As New DataSet
 
         'Create sub directory for xml files if needed.
         If (Not System.IO.Directory.Exists(CommonPath & WiFi_XML.SubDir)) Then
@@ -175,7 +175,7 @@ Public Class frmMain
     ''' SelectedDefaultPathNFile.
     ''' </summary>
     Private Sub cmdDefaultsSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDefaultsSave.Click
-        Dim dt As New DataTable
+        Dim dt As DataTable
         Me.dgvDefaults.EndEdit()
         dt = DirectCast(Me.dgvDefaults.DataSource, DataTable)
         Try
@@ -221,10 +221,8 @@ Public Class frmMain
 
         ds.Clear()
         Dim selected As String = CStr(Me.cboSelectDefault.SelectedItem)
-        Dim ComboText As String
         If Me.cboSelectDefault.Items.IndexOf("Please Make Selection") >= 0 Then
             'It is assumed the combobox was filled in when formload added initial form. 
-            ComboText = Me.cboSelectDefault.SelectedText
             Me.cboSelectDefault.Items.Clear()
             Me.cboSelectDefault.Items.Add("WiFi")
             Me.cboSelectDefault.Items.Add("edlNet")
@@ -301,14 +299,9 @@ Public Class frmMain
     Private Sub cmdScan4USBDevices_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdScan4USBDevices.Click
         Dim Usb_Count As Integer
         Try
-            Dim strUSB_SN, strLoggerDesc, ErrDescription As String
-            Dim intNumOfDevices As Integer = 0
+            Dim ErrDescription As String
             Dim i As Integer
-            Dim UsbDetails As USB_Obj
-            strLoggerDesc = ""
             ErrDescription = ""
-            strUSB_SN = ""
-            intNumOfDevices = 0
             Me.cmdScan4USBDevices.Enabled = False
             Me.cboDeviceSelectUserSet.Enabled = False
             Me.cmdRestoreDefaultSettings.Enabled = False
@@ -335,19 +328,19 @@ Public Class frmMain
                 'Also getting SN for later use.
                 Select Case ft.PIDs(i)
                     Case Is = USB_Obj.WiFi_PID
-                        Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.WiFi, False))
+                        Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.WiFi, False))
                     Case Is = USB_Obj.edlNet_PID
-                        Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.edlNet, False))
+                        Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.edlNet, False))
                     Case Is = USB_Obj.BaseStation_PID
-                        Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.BaseStation, False))
+                        Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.BaseStation, False))
                     Case Is = USB_Obj.Default_PID
                         Select Case ft.Descriptions(i)
                             Case Is = "Marathon edlWiFi"
-                                Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.WiFi, False))
+                                Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.WiFi, False))
                             Case Is = "Marathon edlNet"
-                                Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.edlNet, False))
+                                Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.edlNet, False))
                             Case Is = "Marathon Base Station"
-                                Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, CInt(ft.PIDs(i).ToString), USB_Obj.LgrTypes.BaseStation, False))
+                                Me.cboDeviceSelectUserSet.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.BaseStation, False))
                         End Select
                 End Select
             Next
@@ -443,12 +436,12 @@ Public Class frmMain
                         'power down XTend so settings will be as edlNet. 
                         SelectedUserSettingPathNFile = WiFi_XML.edlBSNetSet_filePath
                         RadioOrNet = &HF1
-                        Dim bNetSet As Boolean = ft.SetCBUS(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, RadioOrNet)
+                        ft.SetCBUS(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, RadioOrNet)
                     Else
                         SelectedUserSettingPathNFile = WiFi_XML.edlBSRadioSet_filePath
                         'Power up XTend for radio commands
                         RadioOrNet = &HF0
-                        Dim bRadioSet As Boolean = ft.SetCBUS(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, RadioOrNet)
+                        ft.SetCBUS(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, RadioOrNet)
                     End If
                     Me.cmdWiFiScan.Visible = False
                     Me.cmdResetUnit.Visible = True
@@ -536,10 +529,8 @@ Public Class frmMain
 
         ds.Clear()
         Dim selected As String = CStr(Me.cboSelectSettings.SelectedItem)
-        Dim ComboText As String
         If Me.cboSelectSettings.Items.IndexOf("Please Make Selection") >= 0 Then
             'It is assumed the combobox was filled in when formload added initial form. 
-            ComboText = Me.cboSelectSettings.SelectedText
             Me.cboSelectSettings.Items.Clear()
             Me.cboSelectSettings.Items.Add("WiFi")
             Me.cboSelectSettings.Items.Add("edlNet")
@@ -594,7 +585,7 @@ Public Class frmMain
     ''' selected settings file.
     ''' </summary>
     Private Sub cmdSettingsSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSettingsSave.Click
-        Dim dt As New DataTable
+        Dim dt As DataTable
         Me.dgvSettingsFields.EndEdit()
         dt = DirectCast(Me.dgvSettingsFields.DataSource, DataTable)
         Try
@@ -690,7 +681,6 @@ Public Class frmMain
     End Sub
 
     Private Sub TabControl1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
-        Dim TabName As String = Me.TabControl1.SelectedTab.ToString
         Dim AddrNum As Integer
         Select Case Me.TabControl1.SelectedIndex
             Case 1 'setup page
@@ -865,7 +855,6 @@ Public Class frmMain
             Return True 'on error
         End If
         'verify that response is not an error. 
-        ts = New UTF8Encoding
         Dim StrCommandResult As String = ts.GetString(RcvBuffer).Trim
         StrResult = StrCommandResult 'set result of the command being sent out for parsing by calling function
         ' The cell colour is reset first so a PeachPuff mark from an earlier write does not
@@ -919,7 +908,6 @@ Public Class frmMain
             Return True 'On error 
         End If
         'verify that response is not an error. 
-        ts = New UTF8Encoding
         Dim StrCommandResult As String = ts.GetString(RcvBuffer).Trim
         If InStr(StrCommandResult, "I/ERROR") Then
             i = InStr(StrCommandResult, "I/ERROR")
@@ -1009,10 +997,6 @@ Public Class frmMain
     End Sub
     Private Sub ComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
         ComboBox1 = DirectCast(sender, ComboBox)
-        Dim selValue As String
-        Dim Command As String
-        selValue = CStr(ComboBox1.SelectedValue)
-        Command = CStr(ComboBox1.Tag)
     End Sub
 
     Private Sub dgvUserSettings_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvUserSettings.CellValidating
@@ -1281,7 +1265,6 @@ Public Class frmMain
         If range = mode.down And curRow >= DataGridView.Rows.Count - 2 Then Exit Sub
         'test if no rows selected
         If curRow = -1 Then Exit Sub
-        Dim temp As String
         Dim jTmp As Integer
         Dim sTmp() As String
         ReDim sTmp(DataGridView.Columns.Count - 1)
@@ -1331,7 +1314,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub reshuffleRows(ByVal sTmp() As String, ByVal iSelectedRow As Integer, ByVal Range As mode, ByVal DataGridView As DataGridView)
         Dim topLim As Integer
-        Dim iTmp, jTmp, kTmp, iTmp2, bottomLim As Integer
+        Dim iTmp, jTmp, bottomLim As Integer
 
         If Range = mode.top Then
             topLim = 0
@@ -1434,7 +1417,7 @@ Public Class frmMain
         'AT+IDOWN/r does not get respone.
         'set timeout to 4 seconds
         Dim RcvBuffer(), SendCmd() As Byte
-        Dim strXtendCommand, ErrDescription As String
+        Dim ErrDescription As String
         Dim ts As UTF8Encoding
         Dim strCommand As String
         If RFCommandMode(True, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).LgrType, ErrDescription, Me.optRadio.Checked) Then
@@ -1456,7 +1439,6 @@ Public Class frmMain
         Else
             'success sending command 
             Call ft.SetTimeOut(CType(Me.cboDeviceSelectUserSet.SelectedItem, USB_Obj).SN, dqUSB_IO.ReadTimeOut, dqUSB_IO.WriteTimeOut, ErrDescription)
-            ts = New UTF8Encoding
             Dim StrCommandResult As String = ts.GetString(RcvBuffer).Trim
             If InStr(StrCommandResult, "I/ERROR") Then
                 Dim j As Integer = InStr(StrCommandResult, "I/ERROR")
@@ -1616,12 +1598,6 @@ Public Class frmMain
 
     End Sub
     Private Sub frmMain_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
-        Dim boolCtlTabVisible As Boolean
-        Dim intMinX As Integer = Me.Width - 60
-        boolCtlTabVisible = False
-        If e.X > intMinX And e.Y < 30 Then
-            boolCtlTabVisible = True
-        End If
         ' Releasing the mouse on the form with exactly Ctrl+Shift+Alt held brings back the
         ' Settings and Defaults tabs. They are appended as indices 4 and 5, so the index cases in
         ' TabControl1_SelectedIndexChanged are unaffected.
@@ -1661,7 +1637,6 @@ Public Class frmMain
                 MsgBox("Error sending command to activate new settings." & vbCrLf & errDescription, MsgBoxStyle.Exclamation, "Activate new edlWiFi settings")
             End If
             'verify that response is not an error. 
-            ts = New UTF8Encoding
             Dim StrCommandResult As String = ts.GetString(RcvBuffer).Trim
             If StrCommandResult = "ERROR" Then
                 MsgBox("Error writing out command (ActivateNewSettings WiFi):" & vbCrLf & "Command= " & models(i), , "Write Out User Settings")
@@ -1695,7 +1670,6 @@ Public Class frmMain
             MsgBox("Error sending command to Reset WiFI." & vbCrLf & errDescription, MsgBoxStyle.Exclamation, "Reset WiFI")
         End If
         'verify that response is not an error. 
-        ts = New UTF8Encoding
         Dim StrCommandResult As String = ts.GetString(RcvBuffer).Trim
         If StrCommandResult = "ERROR" Then
             MsgBox("Error writing out command (ResetSoftware WiFi):" & vbCrLf & "Command= " & models(i), , "Reset WiFI")
@@ -1730,7 +1704,6 @@ Public Class frmMain
                 MsgBox("Error sending command to activate new settings." & vbCrLf & errDescription, MsgBoxStyle.Exclamation, "Activate new Base Station radio settings")
             End If
             'verify that response is not an error. 
-            ts = New UTF8Encoding
             Dim StrCommandResult As String = ts.GetString(RcvBuffer).Trim
             If StrCommandResult = "ERROR" Then
                 MsgBox("Error writing out command (ActivateNewSettings XTend):" & vbCrLf & "Command= " & models(i), , "Write Out User Settings")
@@ -1939,14 +1912,9 @@ Public Class frmMain
         'scan USBs for options
         Dim Usb_Count As Integer
         Try
-            Dim strUSB_SN, strLoggerDesc, ErrDescription As String
-            Dim intNumOfDevices As Integer = 0
+            Dim ErrDescription As String
             Dim i As Integer
-            Dim UsbDetails As USB_Obj
-            strLoggerDesc = ""
             ErrDescription = ""
-            strUSB_SN = ""
-            intNumOfDevices = 0
             Me.cmdUpdatePID.Enabled = False
             Me.cboDeviceSelectConvert.Enabled = False
             Me.cmdRestoreDefaultSettings.Enabled = False
@@ -1970,27 +1938,27 @@ Public Class frmMain
                 'Also getting SN for later use.
                 Select Case ft.PIDs(i)
                     Case Is = USB_Obj.WiFi_PID
-                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.WiFi, True))
+                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.WiFi, True))
                     Case Is = USB_Obj.edlNet_PID
-                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.edlNet, True))
+                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.edlNet, True))
                     Case Is = USB_Obj.BaseStation_PID
-                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.BaseStation, True))
+                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.BaseStation, True))
                     Case Is = USB_Obj.MicroDL_PID
-                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.MicroDL, True))
+                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.MicroDL, True))
                     Case Is = USB_Obj.DataCable_PID
-                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.DataCable, True))
+                        Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.DataCable, True))
                     Case Is = USB_Obj.Default_PID, USB_Obj.Default_PID01
                         Select Case ft.Descriptions(i)
                             Case Is = "Marathon edlWiFi"
-                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.WiFi, True))
+                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.WiFi, True))
                             Case Is = "Marathon edlNet"
-                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.edlNet, True))
+                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.edlNet, True))
                             Case Is = "Marathon Base Station"
-                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.BaseStation, True))
+                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.BaseStation, True))
                             Case Is = "MicroDL Reader"
-                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.MicroDL, True))
+                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.MicroDL, True))
                             Case Is = "Marathon Data Cable"
-                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i).ToString, ft.PIDs(i), USB_Obj.LgrTypes.DataCable, True))
+                                Me.cboDeviceSelectConvert.Items.Add(New USB_Obj(ft.Descriptions(i), ft.SNs(i), ft.PIDs(i), USB_Obj.LgrTypes.DataCable, True))
                         End Select
                 End Select
             Next

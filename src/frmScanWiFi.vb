@@ -31,7 +31,6 @@ Public Class frmScanWiFi
         Dim bSendData() As Byte
         Dim bReadData() As Byte
         Dim u8UART As New System.Text.UTF8Encoding()
-        Dim strData As String = ""
         Dim ResetLoggerConn As Boolean = False
         Dim ScanText As String
         Dim APs() As String
@@ -213,11 +212,6 @@ Public Class frmScanWiFi
             MsgBox("Scan Error" & vbNewLine & ex.Message.ToString & strEx)
         Finally
             Try
-
-            Catch ex As Exception
-
-            End Try
-            Try
                 ' This runs after every early Exit Sub too, so the radio always leaves command
                 ' mode. cmdSelect stays disabled on an empty grid, which keeps CurrentRow from
                 ' being Nothing in cmdSelect_Click.
@@ -287,7 +281,7 @@ Public Class frmScanWiFi
 
         Try
             Call EnableControl(False)
-            Dim iRowNum As Object = dgvWiFiScan.CurrentRow.Index
+            Dim iRowNum As Integer = dgvWiFiScan.CurrentRow.Index
             Dim strSSID As Object = dgvWiFiScan.Item(0, iRowNum).Value
             ' A value that fails to parse becomes 0, which is joined as an open access point.
             Integer.TryParse(dgvWiFiScan.Item(3, iRowNum).Value, intSecurity)
@@ -453,7 +447,6 @@ Public Class frmScanWiFi
         Dim cmdScan() As Byte
         Dim cmdReply() As Byte
         Dim u8UART As New System.Text.UTF8Encoding()
-        Dim strData As String = ""
         Dim strMsg As String = ""
         Dim bFtdiMsg As Boolean
 
