@@ -28,7 +28,7 @@ Public Class frmMain
     ''' The combo editing control that currently carries the SelectedIndexChanged handler.
     ''' comboBoxBeingHandled records that a handler is attached.
     ''' </summary>
-    Private ComboBox1 As ComboBox
+    Private EditingComboBox As ComboBox
     Private comboBoxBeingHandled As Boolean = False
 #End Region
 
@@ -985,9 +985,9 @@ Public Class frmMain
             ' The grid reuses one editing control per column type. The handler is therefore
             ' attached each time editing starts and detached in CellValidating; without the
             ' detach, the same control would gain one more handler per edit.
-            ComboBox1 = TryCast(e.Control, ComboBox)
-            If Not (ComboBox1 Is Nothing) Then
-                AddHandler ComboBox1.SelectedIndexChanged, AddressOf ComboBox_SelectedIndexChanged
+            EditingComboBox = TryCast(e.Control, ComboBox)
+            If Not (EditingComboBox Is Nothing) Then
+                AddHandler EditingComboBox.SelectedIndexChanged, AddressOf ComboBox_SelectedIndexChanged
                 comboBoxBeingHandled = True
             End If
         Catch ex As Exception
@@ -996,17 +996,17 @@ Public Class frmMain
 
     End Sub
     Private Sub ComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
-        ComboBox1 = DirectCast(sender, ComboBox)
+        EditingComboBox = DirectCast(sender, ComboBox)
     End Sub
 
     Private Sub dgvUserSettings_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgvUserSettings.CellValidating
         If dgvUserSettings.Rows(e.RowIndex).IsNewRow Then Return
 
-        ' ComboBox1 is Nothing until a combo cell has been edited, so the handler is detached only
-        ' after one was attached.
+        ' EditingComboBox is Nothing until a combo cell has been edited, so the handler is detached
+        ' only after one was attached.
         If comboBoxBeingHandled Then
 
-            RemoveHandler ComboBox1.SelectedIndexChanged, AddressOf ComboBox_SelectedIndexChanged
+            RemoveHandler EditingComboBox.SelectedIndexChanged, AddressOf ComboBox_SelectedIndexChanged
             comboBoxBeingHandled = False
         End If
     End Sub
