@@ -1986,8 +1986,8 @@ Public Class frmMain
 
     ''' <summary>
     ''' A MicroDL is given Default_PID01 and every other device Default_PID, and the new ProductID
-    ''' is written with SetPID. When SetPID returns False the user is told to re-plug. The list is then
-    ''' cleared, so Refresh is needed before the next conversion.
+    ''' is written with SetPID. When SetPID returns False the user is told to re-plug. The list is
+    ''' then cleared, so Refresh is needed before the next conversion.
     ''' </summary>
     Private Sub cmdUpdatePID_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUpdatePID.Click
         ft.ObjEE_Struct.SerialNumber = ""
